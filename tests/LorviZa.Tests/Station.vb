@@ -78,6 +78,13 @@ Friend Module Station
         OnUi(Sub() item.PerformClick())
     End Sub
 
+    ''' <summary>Types a user and a password into an unlock screen, then presses UNLOCK.</summary>
+    Friend Sub EnterLogin(userBox As TextBox, passwordBox As TextBox, unlockButton As Button, user As String, password As String)
+        Scan(userBox, user)
+        Scan(passwordBox, password)
+        Click(unlockButton)
+    End Sub
+
     ''' <summary>Waits up to five seconds, past a few ticks of the screens' 1.5 s timers.</summary>
     Friend Function WaitFor(condition As Func(Of Boolean)) As Boolean
         For i As Integer = 1 To 50
