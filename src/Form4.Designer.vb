@@ -82,7 +82,7 @@ Partial Class Form4
         'ColumnHeader1
         '
         Me.ColumnHeader1.Text = "Time"
-        Me.ColumnHeader1.Width = 100
+        Me.ColumnHeader1.Width = 115
         '
         'ColumnHeader2
         '
