@@ -9,7 +9,7 @@ Public Class DvScanTests
         Return line.LineNo & "$" & line.Part & "$X$" & line.Sequence
     End Function
 
-    ''' <summary>An order of two lines, FG-checked on the FG screen, then opened on the DV screen.</summary>
+    ''' <summary>An order of two lines, FG-checked on the FG screen.</summary>
     Private Shared Function FgCheckedOrder(pds As String) As List(Of OrderLine)
         Dim order As List(Of OrderLine) = NewOrder(pds, 2)
         ScanFg(OpenFg(), pds, order)
