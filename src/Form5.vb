@@ -97,7 +97,6 @@ Public Class Form5
                                     ' LOCK runs before the log call and the message box. The
                                     ' screen only turns read-only on the next timer tick that
                                     ' reads the lock row.
-                                    TelegramModule.sendStickerErrorDV("PDS : " & txtPDS.Text & vbCrLf & "Line No: " & lbNo.Text & vbCrLf & "Alert : " & TextSkid)
                                     LOCK()
                                     GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "Skid", txtSkid.Text, "ERROR", TextSkid, "DV")
                                     txtSkid.Text = Nothing
@@ -108,7 +107,6 @@ Public Class Form5
 
                             Else
                                 TextSkid = "Skid : " & txtSkid.Text & " Skid Part ไม่ถูกต้อง"
-                                TelegramModule.sendStickerErrorDV("PDS : " & txtPDS.Text & vbCrLf & "Line No: " & lbNo.Text & vbCrLf & "Alert : " & TextSkid)
                                 LOCK()
                                 GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "Skid", txtSkid.Text, "ERROR", TextSkid, "DV")
                                 txtSkid.Text = Nothing
@@ -117,7 +115,6 @@ Public Class Form5
                             End If
                         Else
                             TextSkid = "Skid : " & txtSkid.Text & " Skid ลำดับไม่ถูกต้อง"
-                            TelegramModule.sendStickerErrorDV("PDS : " & txtPDS.Text & vbCrLf & "Line No: " & lbNo.Text & vbCrLf & "Alert : " & TextSkid)
                             LOCK()
                             GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "Skid", txtSkid.Text, "ERROR", TextSkid, "DV")
                             txtSkid.Text = Nothing
@@ -127,7 +124,6 @@ Public Class Form5
 
                     Else
                         TextSkid = "Skid : " & txtSkid.Text & " Skid Barcode ผิดรูปแบบ"
-                        TelegramModule.sendStickerErrorDV("PDS : " & txtPDS.Text & vbCrLf & "Line No: " & lbNo.Text & vbCrLf & "Alert : " & TextSkid)
                         LOCK()
                         GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "Skid", txtSkid.Text, "ERROR", TextSkid, "DV")
                         txtSkid.Text = Nothing

@@ -42,12 +42,8 @@ Public Class DvScanTests
 
     <Theory>
     <InlineData("PDS not FG-checked", "ยังไม่ได้ผ่านการตรวจสอบจาก FG")>
-    <InlineData("skid of another line", "Skid ลำดับไม่ถูกต้อง")>
-    <InlineData("skid of another part", "Skid Part ไม่ถูกต้อง")>
-    <InlineData("skid of another sequence", "Skid SEQ ไม่ถูกต้อง")>
-    <InlineData("skid of another format", "Skid Barcode ผิดรูปแบบ")>
     <InlineData("wrong e-kanban", "Part ใน EKB")>
-    Public Sub MismatchAlertsLocksAndSavesNothing(mismatch As String, alertText As String)
+    Public Sub PdsOrEkbMismatchAlertsLocksAndSavesNothing(mismatch As String, alertText As String)
         Dim pds As String = NewName("DVR")
         Dim line As OrderLine
         If mismatch = "PDS not FG-checked" Then
@@ -58,15 +54,10 @@ Public Class DvScanTests
         Dim dv As Global.LorviZa.Form5 = OpenDv()
         Dim alertsBefore As Integer = Alerts().Length
         Scan(dv.txtPDS, pds)
-        Select Case mismatch
-            Case "skid of another line" : Scan(dv.txtSkid, "2$" & line.Part & "$X$" & line.Sequence)
-            Case "skid of another part" : Scan(dv.txtSkid, "1$X" & line.Part & "$X$" & line.Sequence)
-            Case "skid of another sequence" : Scan(dv.txtSkid, "1$" & line.Part & "$X$9" & line.Sequence)
-            Case "skid of another format" : Scan(dv.txtSkid, "1$" & line.Part & "$" & line.Sequence)
-            Case "wrong e-kanban"
-                Scan(dv.txtSkid, Skid(line))
-                Scan(dv.txtEKB, line.Ekb & "9")
-        End Select
+        If mismatch = "wrong e-kanban" Then
+            Scan(dv.txtSkid, Skid(line))
+            Scan(dv.txtEKB, line.Ekb & "9")
+        End If
 
         Dim sent As String() = Alerts().Skip(alertsBefore).ToArray()
         Assert.Single(sent)
@@ -74,6 +65,32 @@ Public Class DvScanTests
         Assert.Contains(alertText, sent(0))
         Assert.True(IsLocked("DV Scan"))
         Assert.Single(LogRows(pds, "ERROR"))
+        Assert.Empty(Query("SELECT * FROM TB_CHECK_SEQ WHERE [pds-number]=@p0 AND dvcheck=1", pds))
+    End Sub
+
+    <Theory>
+    <InlineData("skid of another line", "Skid ลำดับไม่ถูกต้อง")>
+    <InlineData("skid of another part", "Skid Part ไม่ถูกต้อง")>
+    <InlineData("skid of another sequence", "Skid SEQ ไม่ถูกต้อง")>
+    <InlineData("skid of another format", "Skid Barcode ผิดรูปแบบ")>
+    Public Sub SkidMismatchLocksAndSavesNothingWithoutAlert(mismatch As String, errorText As String)
+        Dim pds As String = NewName("DVS")
+        Dim line As OrderLine = FgCheckedOrder(pds)(0)
+        Dim dv As Global.LorviZa.Form5 = OpenDv()
+        Dim alertsBefore As Integer = Alerts().Length
+        Scan(dv.txtPDS, pds)
+        Select Case mismatch
+            Case "skid of another line" : Scan(dv.txtSkid, "2$" & line.Part & "$X$" & line.Sequence)
+            Case "skid of another part" : Scan(dv.txtSkid, "1$X" & line.Part & "$X$" & line.Sequence)
+            Case "skid of another sequence" : Scan(dv.txtSkid, "1$" & line.Part & "$X$9" & line.Sequence)
+            Case "skid of another format" : Scan(dv.txtSkid, "1$" & line.Part & "$" & line.Sequence)
+        End Select
+
+        Assert.Equal(alertsBefore, Alerts().Length)
+        Assert.True(IsLocked("DV Scan"))
+        Dim errors As List(Of Object()) = LogRows(pds, "ERROR")
+        Assert.Single(errors)
+        Assert.Contains(errorText, CStr(errors(0)(1)))
         Assert.Empty(Query("SELECT * FROM TB_CHECK_SEQ WHERE [pds-number]=@p0 AND dvcheck=1", pds))
     End Sub
 
