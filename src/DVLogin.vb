@@ -34,16 +34,16 @@ Public Class DVLogin
                 cmdsql.Parameters.Add(New SqlParameter("@HostBy", If(Host, "")))
                 cmdsql.Parameters.Add(New SqlParameter("@IPAddress", If(IPHost, "")))
                 cmdsql.ExecuteNonQuery()
-
-            Catch ex As Exception
-                MessageBox.Show("Error..." + ex.Message, "Update Records")
-            Finally
+                ' Only an unlock that was written is announced and leaves this screen.
                 Call sendStickerUnlockDV(" User : " & TextBox1.Text & " ทำการปลดล๊อคเรียบร้อย")
-                cnstr.Close()
                 Form5.Show()
                 TextBox1.Text = Nothing
                 TextBox2.Text = Nothing
                 Me.Hide()
+            Catch ex As Exception
+                MessageBox.Show("Error..." + ex.Message, "Update Records")
+            Finally
+                cnstr.Close()
             End Try
 
         Else

@@ -34,22 +34,23 @@ Public Class Form2
     ''' </summary>
     Function GetPartList(PDS As String, LineNo As Integer) As List(Of PartInfo)
         Dim PartInfos As New List(Of PartInfo)
-        Dim SqlConn As New SqlConnection(GetSQL.ConnectString)
-        Dim strSql = "SELECT A.[part-no], A.[sequence],B.material FROM TB_SCP_ORDER  A LEFT JOIN TB_MASTER_MATERIAL B ON A.[part-no]=B.customer_material WHERE A.[pds-number] = @pds AND A.[line-no]=@line"
-        Dim SqlCmd As New SqlCommand(strSql, SqlConn)
-        SqlCmd.Parameters.AddWithValue("@pds", PDS)
-        SqlCmd.Parameters.AddWithValue("@line", LineNo)
-        SqlConn.Open()
-        Dim SqlDat As SqlDataReader = SqlCmd.ExecuteReader
-        While SqlDat.Read
-            Dim PartInfo As New PartInfo
-            PartInfo.xPartNo = SqlDat.Item("part-no").ToString()
-            PartInfo.xSequence = SqlDat.Item("sequence").ToString()
-            PartInfo.xSAP = SqlDat.Item("material").ToString()
-            PartInfos.Add(PartInfo)
-        End While
-        SqlDat.Close()
-        SqlConn.Close()
+        Using SqlConn As New SqlConnection(GetSQL.ConnectString)
+            Dim strSql = "SELECT A.[part-no], A.[sequence],B.material FROM TB_SCP_ORDER  A LEFT JOIN TB_MASTER_MATERIAL B ON A.[part-no]=B.customer_material WHERE A.[pds-number] = @pds AND A.[line-no]=@line"
+            Dim SqlCmd As New SqlCommand(strSql, SqlConn)
+            SqlCmd.Parameters.AddWithValue("@pds", PDS)
+            SqlCmd.Parameters.AddWithValue("@line", LineNo)
+            SqlConn.Open()
+            Dim SqlDat As SqlDataReader = SqlCmd.ExecuteReader
+            While SqlDat.Read
+                Dim PartInfo As New PartInfo
+                PartInfo.xPartNo = SqlDat.Item("part-no").ToString()
+                PartInfo.xSequence = SqlDat.Item("sequence").ToString()
+                PartInfo.xSAP = SqlDat.Item("material").ToString()
+                PartInfos.Add(PartInfo)
+            End While
+            SqlDat.Close()
+            SqlConn.Close()
+        End Using
 
         Return PartInfos
     End Function
@@ -203,8 +204,7 @@ Public Class Form2
                     sendStickerErrorFG(Alert)
                     LOCK()
                     MessageBox.Show(msgError)
-                    ' The PDS is logged as the scanned value; the tag appears only in the message.
-                    GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "ERROR", msgError, "FG")
+                    GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "ERROR", msgError, "FG")
                     txtTAG.Text = Nothing
                     txtTAG.Focus()
                     Exit Sub
@@ -220,7 +220,7 @@ Public Class Form2
                         sendStickerErrorFG(Alert)
                         LOCK()
                         MessageBox.Show(msgError)
-                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "ERROR", msgError, "FG")
+                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "ERROR", msgError, "FG")
                         txtTAG.Text = Nothing
                         txtTAG.Focus()
                         Exit Sub
@@ -238,7 +238,7 @@ Public Class Form2
                     sendStickerErrorFG(Alert)
                     LOCK()
                     MessageBox.Show(msgError)
-                    GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "ERROR", msgError, "FG")
+                    GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "ERROR", msgError, "FG")
                     txtTAG.Text = Nothing
                     txtTAG.Focus()
                     Exit Sub
@@ -250,7 +250,7 @@ Public Class Form2
                     Dim PO As String = barcode(2)
                     If SAP = lbSAP.Text Then
                         Dim mess As String = "TAG : " + txtTAG.Text + " ถูกต้อง!"
-                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "OK", mess, "FG")
+                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "OK", mess, "FG")
                         ListView1.Items(Me.CurrentRow).SubItems(4).Text = "True"
                         ListView1.Items(Me.CurrentRow).SubItems(6).Text = txtTAG.Text
                         ' txtEKB is only disabled at the e-kanban step, not cleared, so it still
@@ -304,22 +304,25 @@ Public Class Form2
                                     Next
                                 End If
                             Else
-
-                                For rowIndex As Integer = 0 To ListView1.Items.Count - 1
-                                    Dim sq As String = ListView1.Items(rowIndex).SubItems(0).Text
-                                    Dim ln As String = ListView1.Items(rowIndex).SubItems(1).Text
-                                    Dim sa As String = ListView1.Items(rowIndex).SubItems(2).Text
-                                    Dim kb As String = ListView1.Items(rowIndex).SubItems(3).Text
-                                    Dim ch As String = ListView1.Items(rowIndex).SubItems(4).Text
-                                    Dim ep As String = ListView1.Items(rowIndex).SubItems(5).Text
-                                    Dim tg As String = ListView1.Items(rowIndex).SubItems(6).Text
-                                    Dim ek As String = ListView1.Items(rowIndex).SubItems(7).Text
-                                    Dim sqlConnectionn = New SqlConnection()
-                                    Dim sqlCommand = New SqlCommand()
-                                    Try
-                                        sqlConnectionn.ConnectionString = GetSQL.ConnectString
-                                        sqlConnectionn.Open()
+                                ' One connection and one transaction take every row: when an
+                                ' insert fails, closing the connection rolls the others back.
+                                Dim sqlConnectionn = New SqlConnection()
+                                Try
+                                    sqlConnectionn.ConnectionString = GetSQL.ConnectString
+                                    sqlConnectionn.Open()
+                                    Dim sqlTransaction As SqlTransaction = sqlConnectionn.BeginTransaction()
+                                    For rowIndex As Integer = 0 To ListView1.Items.Count - 1
+                                        Dim sq As String = ListView1.Items(rowIndex).SubItems(0).Text
+                                        Dim ln As String = ListView1.Items(rowIndex).SubItems(1).Text
+                                        Dim sa As String = ListView1.Items(rowIndex).SubItems(2).Text
+                                        Dim kb As String = ListView1.Items(rowIndex).SubItems(3).Text
+                                        Dim ch As String = ListView1.Items(rowIndex).SubItems(4).Text
+                                        Dim ep As String = ListView1.Items(rowIndex).SubItems(5).Text
+                                        Dim tg As String = ListView1.Items(rowIndex).SubItems(6).Text
+                                        Dim ek As String = ListView1.Items(rowIndex).SubItems(7).Text
+                                        Dim sqlCommand = New SqlCommand()
                                         sqlCommand.Connection = sqlConnectionn
+                                        sqlCommand.Transaction = sqlTransaction
                                         ' Columns go into the insert as follows: column 0
                                         ' (line-no) to @line, 2 (sequence) to @seq, 3 (kanban-no)
                                         ' to [part-code], 6 to the tag and 7 to the e-kanban.
@@ -332,13 +335,14 @@ Public Class Form2
                                         sqlCommand.Parameters.AddWithValue("@tag", tg)
                                         sqlCommand.Parameters.AddWithValue("@seq", sa)
                                         sqlCommand.ExecuteNonQuery()
-                                    Catch ex As Exception
-                                        MessageBox.Show("Error..." & ex.Message, "Insert Records")
-                                        Exit Sub
-                                    Finally
-                                        sqlConnectionn.Close()
-                                    End Try
-                                Next
+                                    Next
+                                    sqlTransaction.Commit()
+                                Catch ex As Exception
+                                    MessageBox.Show("Error..." & ex.Message, "Insert Records")
+                                    Exit Sub
+                                Finally
+                                    sqlConnectionn.Close()
+                                End Try
                             End If
                             Dim mess1 As String = "PDS : " + txtPDS.Text + " ตรวจสอบและบันทึกลงฐานข้อมูลสำเร็จ!!"
                             GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "PDS", txtPDS.Text, "OK", mess1, "FG")
@@ -384,7 +388,7 @@ Public Class Form2
                         sendStickerErrorFG(Alert)
                         LOCK()
                         MessageBox.Show(msgError)
-                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "ERROR", msgError, "FG")
+                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "ERROR", msgError, "FG")
                         txtTAG.Text = Nothing
                         txtTAG.Focus()
                     End If
@@ -475,7 +479,7 @@ Public Class Form2
                 End Using
             Catch sqlexc As SqlException
                 MsgBox(sqlexc.Message)
-                Return "Error"
+                Return False
             End Try
         End Using
     End Function
@@ -557,6 +561,8 @@ Public Class Form2
     ''' Exceptions other than SqlException are swallowed here and leave the fields as they were.
     ''' </summary>
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        ' The timer waits while CheckLOCK shows an error box, so boxes do not stack up tick by tick.
+        Timer1.Stop()
         Try
             If CheckLOCK() Then
                 txtPDS.ReadOnly = True
@@ -572,6 +578,7 @@ Public Class Form2
         Catch ex As Exception
 
         End Try
+        Timer1.Start()
     End Sub
 
     ''' <summary>

@@ -47,25 +47,26 @@ Public Class Form3
     Public Function GetPartList(ByVal PDS As String, ByVal LineNo As Integer) As List(Of PartInfo)
         Dim partList As New List(Of PartInfo)
 
-        Dim sqlconn As New SqlConnection(GetSQL.ConnectString)
-        Dim sqlstr As String
-        sqlstr = "SELECT A.[part-no], A.[sequence],B.material FROM TB_SCP_ORDER  A LEFT JOIN TB_MASTER_MATERIAL B ON A.[part-no]=B.customer_material WHERE A.[pds-number] = @pds AND A.[line-no]=@line"
-        Dim sqlcomm As New SqlCommand(sqlstr, sqlconn)
-        sqlcomm.Parameters.AddWithValue("@pds", PDS)
-        sqlcomm.Parameters.AddWithValue("@line", LineNo)
-        sqlconn.Open()
-        Dim dr As SqlDataReader = sqlcomm.ExecuteReader()
+        Using sqlconn As New SqlConnection(GetSQL.ConnectString)
+            Dim sqlstr As String
+            sqlstr = "SELECT A.[part-no], A.[sequence],B.material FROM TB_SCP_ORDER  A LEFT JOIN TB_MASTER_MATERIAL B ON A.[part-no]=B.customer_material WHERE A.[pds-number] = @pds AND A.[line-no]=@line"
+            Dim sqlcomm As New SqlCommand(sqlstr, sqlconn)
+            sqlcomm.Parameters.AddWithValue("@pds", PDS)
+            sqlcomm.Parameters.AddWithValue("@line", LineNo)
+            sqlconn.Open()
+            Dim dr As SqlDataReader = sqlcomm.ExecuteReader()
 
-        Dim xPartInfo As PartInfo
-        While dr.Read
-            xPartInfo = New PartInfo
-            xPartInfo.xPartNo = dr("part-no").ToString
-            xPartInfo.xSequence = dr("sequence").ToString
-            xPartInfo.xSAP = dr("material").ToString
-            partList.Add(xPartInfo)
-        End While
-        dr.Close()
-        sqlconn.Close()
+            Dim xPartInfo As PartInfo
+            While dr.Read
+                xPartInfo = New PartInfo
+                xPartInfo.xPartNo = dr("part-no").ToString
+                xPartInfo.xSequence = dr("sequence").ToString
+                xPartInfo.xSAP = dr("material").ToString
+                partList.Add(xPartInfo)
+            End While
+            dr.Close()
+            sqlconn.Close()
+        End Using
         Return partList
     End Function
 
@@ -242,7 +243,7 @@ Public Class Form3
                     Dim xx As String
                     xx = "TAG : " & txtTAG.Text & " ซ้ำ ในระบบ!"
                     MessageBox.Show(xx)
-                    GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "ERROR", xx, "DV")
+                    GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "ERROR", xx, "DV")
                     txtTAG.Text = Nothing
                     txtTAG.Focus()
                     Exit Sub
@@ -259,7 +260,7 @@ Public Class Form3
                         Dim xx As String
                         xx = "TAG : " & txtTAG.Text & " ซ้ำ ในตาราง!"
                         MessageBox.Show(xx)
-                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "ERROR", xx, "DV")
+                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "ERROR", xx, "DV")
                         txtTAG.Text = Nothing
                         txtTAG.Focus()
                         Exit Sub
@@ -281,7 +282,7 @@ Public Class Form3
                     Dim dx As String
                     dx = "TAG : " & txtTAG.Text & " Format ไม่ถูกต้อง!"
                     MessageBox.Show(dx)
-                    GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "ERROR", dx, "DV")
+                    GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "ERROR", dx, "DV")
                     ' A badly formatted TAG is left in the box rather than cleared.
                     Exit Sub
                 End If
@@ -293,7 +294,7 @@ Public Class Form3
                     If PartNo = lbSAP.Text Then
                         Dim ss As String
                         ss = "TAG : " & txtTAG.Text & " ถูกต้อง!"
-                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "OK", ss, "DV")
+                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "OK", ss, "DV")
                         ' txtEKB.Text is copied into the row here, before it is cleared a few
                         ' lines below.
                         ListView1.Items.Item(CurrentRow).SubItems.Item(4).Text = "True"
@@ -350,24 +351,27 @@ Public Class Form3
                                 End If
                             Else
                                 ' With no TB_CHECK_SEQ row for the PDS, one row per list item is
-                                ' inserted with dvcheck=1. There is no transaction, so rows
-                                ' inserted before a failure remain.
-                                For itr = 0 To ListView1.Items.Count - 1
-                                    line1 = ListView1.Items(itr).SubItems(0).Text
-                                    Part1 = ListView1.Items(itr).SubItems(1).Text
-                                    seq1 = ListView1.Items(itr).SubItems(2).Text
-                                    kbn1 = ListView1.Items(itr).SubItems(3).Text
-                                    dvchk = ListView1.Items(itr).SubItems(4).Text
-                                    sap = ListView1.Items(itr).SubItems(5).Text
-                                    tag = ListView1.Items(itr).SubItems(6).Text
-                                    ekb1 = ListView1.Items(itr).SubItems(7).Text
+                                ' inserted with dvcheck=1, in one transaction on one connection:
+                                ' when an insert fails, closing the connection rolls the others
+                                ' back.
+                                Dim myconn As SqlConnection = New SqlConnection()
+                                Try
+                                    myconn.ConnectionString = GetSQL.ConnectString
+                                    myconn.Open()
+                                    Dim mytran As SqlTransaction = myconn.BeginTransaction()
+                                    For itr = 0 To ListView1.Items.Count - 1
+                                        line1 = ListView1.Items(itr).SubItems(0).Text
+                                        Part1 = ListView1.Items(itr).SubItems(1).Text
+                                        seq1 = ListView1.Items(itr).SubItems(2).Text
+                                        kbn1 = ListView1.Items(itr).SubItems(3).Text
+                                        dvchk = ListView1.Items(itr).SubItems(4).Text
+                                        sap = ListView1.Items(itr).SubItems(5).Text
+                                        tag = ListView1.Items(itr).SubItems(6).Text
+                                        ekb1 = ListView1.Items(itr).SubItems(7).Text
 
-                                    Dim myconn As SqlConnection = New SqlConnection()
-                                    Dim mycmd As SqlCommand = New SqlCommand()
-                                    Try
-                                        myconn.ConnectionString = GetSQL.ConnectString
-                                        myconn.Open()
+                                        Dim mycmd As SqlCommand = New SqlCommand()
                                         mycmd.Connection = myconn
+                                        mycmd.Transaction = mytran
                                         mycmd.CommandText = "INSERT INTO TB_CHECK_SEQ([pds-number],[line-no],[ekb-number],[part-code],[tag007-number],sequence,dvcheck,[dvcheck-date])" & _
                                     "VALUES(@pds,@line,@ekb,@part,@tag,@seq,1,GETDATE())"
                                         mycmd.Parameters.AddWithValue("@pds", txtPDS.Text)
@@ -379,13 +383,14 @@ Public Class Form3
                                         mycmd.Parameters.AddWithValue("@tag", tag)
                                         mycmd.Parameters.AddWithValue("@seq", seq1)
                                         mycmd.ExecuteNonQuery()
-                                    Catch ex As Exception
-                                        MessageBox.Show("Error..." & ex.Message, "Insert Records")
-                                        Exit Sub
-                                    Finally
-                                        myconn.Close()
-                                    End Try
-                                Next
+                                    Next
+                                    mytran.Commit()
+                                Catch ex As Exception
+                                    MessageBox.Show("Error..." & ex.Message, "Insert Records")
+                                    Exit Sub
+                                Finally
+                                    myconn.Close()
+                                End Try
                             End If
                             Dim dx As String
                             dx = "PDS : " & txtPDS.Text & " ตรวจสอบและบันทึกลงฐานข้อมูลสำเร็จ!!"
@@ -427,7 +432,7 @@ Public Class Form3
                         Dim ss As String
                         ss = "Part ใน TAG : " & txtTAG.Text & " ไม่ถูกต้อง!"
                         MessageBox.Show(ss)
-                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtPDS.Text, "ERROR", ss, "DV")
+                        GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "ERROR", ss, "DV")
                         txtTAG.Text = Nothing
                         txtTAG.Focus()
                         Exit Sub
@@ -455,6 +460,7 @@ Public Class Form3
                 cn.Close()
                 Return True
             End If
+            cn.Close()
         Catch ex As SqlException
             cn.Close()
             MsgBox(ex.Message.ToString)
@@ -496,14 +502,15 @@ Public Class Form3
                 cn.Close()
                 Return True
             End If
+            cn.Close()
         Catch ex As SqlException
             cn.Close()
             MsgBox(ex.Message.ToString)
         End Try
     End Function
     ''' <summary>
-    ''' Reads dvcheck as text and converts it to Boolean on return. No row gives False. Because of
-    ''' the grouping, when rows of one PDS differ in dvcheck, the first group read decides.
+    ''' Reads dvcheck as text and converts it to Boolean on return. No row gives False. When rows of
+    ''' one PDS differ in dvcheck, the ORDER BY puts the unchecked group first, and it decides.
     ''' </summary>
     Public Function CheckPDS_DV_Status(ByVal PDS As String) As Boolean
 
@@ -511,7 +518,7 @@ Public Class Form3
         Using cn As New SqlConnection(sqlconn)
             Try
                 cn.Open()
-                Dim sqlstr As String = "SELECT dvcheck FROM TB_CHECK_SEQ WHERE [pds-number] = @pds group by [pds-number],dvcheck "
+                Dim sqlstr As String = "SELECT dvcheck FROM TB_CHECK_SEQ WHERE [pds-number] = @pds group by [pds-number],dvcheck ORDER BY dvcheck"
                 Using scmd As New SqlCommand(sqlstr, cn)
                     scmd.Parameters.AddWithValue("@pds", PDS)
                     Using dr As SqlDataReader = scmd.ExecuteReader
@@ -524,13 +531,13 @@ Public Class Form3
                 End Using
             Catch ex As SqlException
                 MsgBox(ex.Message)
-                Return "Error"
+                Return False
             End Try
         End Using
     End Function
 
     ''' <summary>
-    ''' Same rule as CheckPDS_DV_Status, applied to fgcheck.
+    ''' Same rule as CheckPDS_DV_Status, applied to fgcheck, but without the ORDER BY.
     ''' </summary>
     Public Function CheckPDS_FG_Status(ByVal PDS As String) As Boolean
 
@@ -551,7 +558,7 @@ Public Class Form3
                 End Using
             Catch ex As SqlException
                 MsgBox(ex.Message)
-                Return "Error"
+                Return False
             End Try
         End Using
     End Function
@@ -575,6 +582,7 @@ Public Class Form3
                 cn.Close()
                 Return True
             End If
+            cn.Close()
         Catch ex As SqlException
             cn.Close()
             MsgBox(ex.Message.ToString)
@@ -682,6 +690,8 @@ Public Class Form3
     ''' survives a lock. Any exception is swallowed, leaving the last shown state.
     ''' </summary>
     Private Sub Timer1_Tick_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        ' The timer waits while CheckLOCK shows an error box, so boxes do not stack up tick by tick.
+        Timer1.Stop()
         Try
             If CheckLOCK() = True Then
                 txtPDS.ReadOnly = True
@@ -698,6 +708,6 @@ Public Class Form3
         Catch ex As Exception
 
         End Try
-
+        Timer1.Start()
     End Sub
 End Class

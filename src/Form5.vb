@@ -37,30 +37,31 @@ Public Class Form5
     Public Function GetPartList(ByVal PDS As String, ByVal LineNo As Integer) As List(Of PartInfo)
 
         Dim partList As New List(Of PartInfo)
-        Dim connect As New SqlConnection(GetSQL.ConnectString)
+        Using connect As New SqlConnection(GetSQL.ConnectString)
 
-        Dim query As String = "SELECT A.[part-no], A.[sequence],B.material " & _
-                              "FROM TB_SCP_ORDER  A " & _
-                              "LEFT JOIN TB_MASTER_MATERIAL B ON A.[part-no]=B.customer_material " & _
-                              "WHERE A.[pds-number] = @pds AND A.[line-no]=@line"
+            Dim query As String = "SELECT A.[part-no], A.[sequence],B.material " & _
+                                  "FROM TB_SCP_ORDER  A " & _
+                                  "LEFT JOIN TB_MASTER_MATERIAL B ON A.[part-no]=B.customer_material " & _
+                                  "WHERE A.[pds-number] = @pds AND A.[line-no]=@line"
 
-        Dim cmd As New SqlCommand(query, connect)
-        cmd.Parameters.AddWithValue("@pds", PDS)
-        cmd.Parameters.AddWithValue("@line", LineNo)
-        connect.Open()
+            Dim cmd As New SqlCommand(query, connect)
+            cmd.Parameters.AddWithValue("@pds", PDS)
+            cmd.Parameters.AddWithValue("@line", LineNo)
+            connect.Open()
 
-        Dim reader As SqlDataReader = cmd.ExecuteReader()
-        Do While reader.Read()
-            Dim part As New PartInfo
-            part.xPartNo = reader("part-no").ToString
-            part.xSequence = reader("sequence").ToString
-            part.xSAP = reader("material").ToString
+            Dim reader As SqlDataReader = cmd.ExecuteReader()
+            Do While reader.Read()
+                Dim part As New PartInfo
+                part.xPartNo = reader("part-no").ToString
+                part.xSequence = reader("sequence").ToString
+                part.xSAP = reader("material").ToString
 
-            partList.Add(part)
+                partList.Add(part)
 
-        Loop
-        reader.Close()
-        connect.Close()
+            Loop
+            reader.Close()
+            connect.Close()
+        End Using
 
         Return partList
     End Function
@@ -76,9 +77,8 @@ Public Class Form5
                     ' "12-345" and lbSeq is "7". Any other field count is treated as a bad format.
                     Dim Pattern As String() = txtSkid.Text.Split("$")
                     Dim TextSkid As String
-                    If Pattern.Length = 4 Then
-                        ' A non-numeric first field throws here. The Catch below only shows the
-                        ' message, so that case neither locks nor logs.
+                    ' A non-numeric first field counts as a bad format too.
+                    If Pattern.Length = 4 AndAlso IsNumeric(Pattern(0)) Then
                         Dim SkidNo As Integer = Pattern(0)
                         Dim Skid As String = Pattern(1)
                         Dim Seq As String = Pattern(2)
@@ -311,6 +311,7 @@ Public Class Form5
                 TestTAG007 = True
                 Exit Do
             Loop
+            conn.Close()
         Catch EX As SqlException
             conn.Close()
             MsgBox(EX.Message.ToString)
@@ -353,6 +354,7 @@ Public Class Form5
                 TestPDS = True
                 Exit Do
             Loop
+            conn.Close()
         Catch EX As SqlException
             conn.Close()
             MsgBox(EX.Message.ToString)
@@ -361,10 +363,10 @@ Public Class Form5
 
     End Function
     ''' <summary>
-    ''' The GROUP BY returns one row per distinct dvcheck value, and only the first is read. When a
-    ''' PDS has lines both checked and unchecked, the result depends on row order. A NULL dvcheck
-    ''' becomes an empty string, which does not convert to Boolean and throws past the SqlException
-    ''' handler.
+    ''' The GROUP BY returns one row per distinct dvcheck value, and only the first is read. The
+    ''' ORDER BY puts an unchecked line first, so a PDS is checked only when all its lines are. A
+    ''' NULL dvcheck becomes an empty string, which does not convert to Boolean and throws past the
+    ''' SqlException handler. A SqlException gives False.
     ''' </summary>
     Public Function CheckPDS_DV_Status(ByVal PDS As String) As Boolean
         Dim connString As String = GetSQL.ConnectString
@@ -373,7 +375,7 @@ Public Class Form5
                 conn.Open()
 
                 ' Use parameterized SQL query
-                Dim query As String = "SELECT dvcheck FROM TB_CHECK_SEQ WHERE [pds-number] = @pds group by [pds-number],dvcheck "
+                Dim query As String = "SELECT dvcheck FROM TB_CHECK_SEQ WHERE [pds-number] = @pds group by [pds-number],dvcheck ORDER BY dvcheck"
                 Using command As New SqlCommand(query, conn)
                     ' Add parameter to SQL command
                     command.Parameters.AddWithValue("@pds", PDS)
@@ -388,12 +390,12 @@ Public Class Form5
                 End Using
             Catch ex As SqlException
                 MsgBox(ex.Message)
-                Return "Error"
+                Return False
             End Try
         End Using
     End Function
     ''' <summary>
-    ''' Same rules as CheckPDS_DV_Status, applied to fgcheck.
+    ''' Same rules as CheckPDS_DV_Status, applied to fgcheck, but without the ORDER BY.
     ''' </summary>
     Public Function CheckPDS_FG_Status(ByVal PDS As String) As Boolean
         Dim connString As String = GetSQL.ConnectString
@@ -417,7 +419,7 @@ Public Class Form5
                 End Using
             Catch ex As SqlException
                 MsgBox(ex.Message)
-                Return "Error"
+                Return False
             End Try
         End Using
     End Function
@@ -440,6 +442,7 @@ Public Class Form5
                 TestPDS = True
                 Exit Do
             Loop
+            conn.Close()
         Catch EX As SqlException
             conn.Close()
             MsgBox(EX.Message.ToString)
@@ -560,6 +563,8 @@ Public Class Form5
     ''' the scan steps are kept. All exceptions are swallowed.
     ''' </summary>
     Private Sub Timer1_Tick_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        ' The timer waits while CheckLOCK shows an error box, so boxes do not stack up tick by tick.
+        Timer1.Stop()
         Try
             If CheckLOCK() = True Then
                 txtPDS.ReadOnly = True
@@ -577,6 +582,7 @@ Public Class Form5
         Catch ex As Exception
 
         End Try
+        Timer1.Start()
     End Sub
 
     ''' <summary>
@@ -610,29 +616,29 @@ Public Class Form5
                             ' When dvcheck already reads true, nothing is written here, but the
                             ' success log and message below still run.
                             If Not CheckPDS_DV_Status(txtPDS.Text) Then
-                                ' Each row uses its own connection with no transaction. A failure
-                                ' shows a message and exits, leaving earlier rows written and the
-                                ' screen unchanged.
-                                For L = 0 To ListView1.Items.Count - 1
-                                    Dim line As String = ListView1.Items(L).SubItems(0).Text
-                                    Dim part As String = ListView1.Items(L).SubItems(1).Text
-                                    Dim seq As String = ListView1.Items(L).SubItems(2).Text
-                                    Dim KB As String = ListView1.Items(L).SubItems(3).Text
+                                ' One connection and one transaction take every row: when a write
+                                ' fails, closing the connection rolls the others back.
+                                Dim sqlConn As New SqlConnection()
+                                Try
+                                    sqlConn.ConnectionString = GetSQL.ConnectString
+                                    sqlConn.Open()
+                                    Dim sqlTransaction As SqlTransaction = sqlConn.BeginTransaction()
+                                    For L = 0 To ListView1.Items.Count - 1
+                                        Dim line As String = ListView1.Items(L).SubItems(0).Text
+                                        Dim part As String = ListView1.Items(L).SubItems(1).Text
+                                        Dim seq As String = ListView1.Items(L).SubItems(2).Text
+                                        Dim KB As String = ListView1.Items(L).SubItems(3).Text
 
-                                    Dim EKBQuery As String = ListView1.Items(L).SubItems(4).Text
-                                    Dim Qty As String = ListView1.Items(L).SubItems(5).Text
-                                    Dim Skid As String = ListView1.Items(L).SubItems(6).Text
+                                        Dim EKBQuery As String = ListView1.Items(L).SubItems(4).Text
+                                        Dim Qty As String = ListView1.Items(L).SubItems(5).Text
+                                        Dim Skid As String = ListView1.Items(L).SubItems(6).Text
 
-                                    Dim EKB As String = ListView1.Items(L).SubItems(7).Text
+                                        Dim EKB As String = ListView1.Items(L).SubItems(7).Text
 
+                                        Dim sqlCmd As New SqlCommand()
 
-                                    Dim sqlConn As New SqlConnection()
-                                    Dim sqlCmd As New SqlCommand()
-                                    Try
-                                        sqlConn.ConnectionString = GetSQL.ConnectString
-
-                                        sqlConn.Open()
                                         sqlCmd.Connection = sqlConn
+                                        sqlCmd.Transaction = sqlTransaction
                                         ' Rows are matched on PDS, line and sequence. A line with
                                         ' no matching row updates nothing and raises no error.
                                         sqlCmd.CommandText = "UPDATE TB_CHECK_SEQ SET dvcheck=1,[dvcheck-date]=GETDATE(),[skid-barcode]=@skid" & _
@@ -646,56 +652,56 @@ Public Class Form5
                                         sqlCmd.Parameters.AddWithValue("@seq", If(seq, ""))
 
                                         sqlCmd.ExecuteNonQuery()
-                                    Catch ex As Exception
-
-                                        MessageBox.Show("Error..." & ex.Message, "Insert Records")
-                                        Exit Sub
-                                    Finally
-                                        sqlConn.Close()
-
-                                    End Try
-                                Next
+                                    Next
+                                    sqlTransaction.Commit()
+                                Catch ex As Exception
+                                    MessageBox.Show("Error..." & ex.Message, "Insert Records")
+                                    Exit Sub
+                                Finally
+                                    sqlConn.Close()
+                                End Try
                             End If
 
                         Else
-                            For L = 0 To ListView1.Items.Count - 1
-                                Dim line As String = ListView1.Items(L).SubItems(0).Text
-                                Dim part As String = ListView1.Items(L).SubItems(1).Text
-                                Dim Seq As String = ListView1.Items(L).SubItems(2).Text
-                                Dim KB As String = ListView1.Items(L).SubItems(3).Text
-                                Dim EKBQuery As String = ListView1.Items(L).SubItems(4).Text
-                                Dim Qty As String = ListView1.Items(L).SubItems(5).Text
-                                Dim Skid As String = ListView1.Items(L).SubItems(6).Text
+                            ' One connection and one transaction take every row: when a write
+                            ' fails, closing the connection rolls the others back.
+                            Dim sqlConn As New SqlConnection()
+                            Try
+                                sqlConn.ConnectionString = GetSQL.ConnectString
+                                sqlConn.Open()
+                                Dim sqlTransaction As SqlTransaction = sqlConn.BeginTransaction()
+                                For L = 0 To ListView1.Items.Count - 1
+                                    Dim line As String = ListView1.Items(L).SubItems(0).Text
+                                    Dim part As String = ListView1.Items(L).SubItems(1).Text
+                                    Dim Seq As String = ListView1.Items(L).SubItems(2).Text
+                                    Dim KB As String = ListView1.Items(L).SubItems(3).Text
+                                    Dim EKBQuery As String = ListView1.Items(L).SubItems(4).Text
+                                    Dim Qty As String = ListView1.Items(L).SubItems(5).Text
+                                    Dim Skid As String = ListView1.Items(L).SubItems(6).Text
 
+                                    Dim EKB As String = ListView1.Items(L).SubItems(7).Text
 
-                                Dim EKB As String = ListView1.Items(L).SubItems(7).Text
+                                    Dim sqlCmd As New SqlCommand()
 
-                                Dim sqlConn As New SqlConnection()
-                                Dim sqlCmd As New SqlCommand()
-                                Try
-                                    sqlConn.ConnectionString = GetSQL.ConnectString
-
-
-                                    sqlConn.Open()
                                     sqlCmd.Connection = sqlConn
+                                    sqlCmd.Transaction = sqlTransaction
                                     sqlCmd.CommandText = "INSERT INTO TB_CHECK_SEQ([pds-number],[line-no],[ekb-number],[part-code],[skid-barcode],sequence,dvcheck,[dvcheck-date])" & _
                                                         "VALUES(@pds,@line,@ekb,@part,@skid,@seq,1,GETDATE())"
                                     sqlCmd.Parameters.AddWithValue("@pds", If(txtPDS.Text, ""))
                                     sqlCmd.Parameters.AddWithValue("@line", If(line, ""))
                                     sqlCmd.Parameters.AddWithValue("@ekb", If(EKB, ""))
                                     sqlCmd.Parameters.AddWithValue("@part", If(KB, ""))
-                                    sqlCmd.Parameters.AddWithValue("@skid", Convert.ToString(Me.Tag))
+                                    sqlCmd.Parameters.AddWithValue("@skid", If(Skid, ""))
                                     sqlCmd.Parameters.AddWithValue("@seq", If(Seq, ""))
                                     sqlCmd.ExecuteNonQuery()
-
-                                Catch ex As Exception
-
-                                    MessageBox.Show("Error..." & ex.Message, "Insert Records")
-                                    Exit Sub
-                                Finally
-                                    sqlConn.Close()
-                                End Try
-                            Next
+                                Next
+                                sqlTransaction.Commit()
+                            Catch ex As Exception
+                                MessageBox.Show("Error..." & ex.Message, "Insert Records")
+                                Exit Sub
+                            Finally
+                                sqlConn.Close()
+                            End Try
                         End If
                         Dim strMsg As String = "PDS : " & txtPDS.Text & " ตรวจสอบและบันทึกลงฐานข้อมูลสำเร็จ!!"
                         GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "PDS", txtPDS.Text, "OK", strMsg, "DV")

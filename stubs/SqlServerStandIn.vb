@@ -1,19 +1,20 @@
 ' SQL Server stand-in. Not SQL Server: a small TDS 7.4 server on 127.0.0.1:1433 that lets the
 ' program's System.Data.SqlClient code run on this machine. Every statement runs as it is on one
 ' SQLite file, made from the schema when it does not exist; only GETDATE() is added as a function.
+' A client's transaction (BeginTransaction) runs on a SQLite connection of its own until it ends.
 ' Any login is accepted, TLS is not offered, and what SQLite cannot run comes back as a SQL error.
 Public Class SqlServerStandIn
     Private Const DoneMore As Integer = &H1, DoneError As Integer = &H2, DoneCount As Integer = &H10, DoneAttn As Integer = &H20
     ' 09 04 D0 00 34: SQL_Latin1_General_CP1_CI_AS, the collation SqlClient sends NVARCHAR parameters with.
     Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
+    Private ReadOnly FilePath As String
     Private ReadOnly Db As SqliteConnection
     Private ReadOnly DbLock As New Object
 
     Public Sub New(schemaPath As String, databasePath As String)
         Dim isNew As Boolean = Not File.Exists(databasePath)
-        Db = New SqliteConnection("Data Source=" & databasePath)
-        Db.Open()
-        Db.CreateFunction("GETDATE", Function() DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture))
+        FilePath = databasePath
+        Db = OpenDatabase()
         If isNew Then
             Using cmd As SqliteCommand = Db.CreateCommand()
                 cmd.CommandText = File.ReadAllText(schemaPath)
@@ -21,6 +22,13 @@ Public Class SqlServerStandIn
             End Using
         End If
     End Sub
+
+    Private Function OpenDatabase() As SqliteConnection
+        Dim connection As New SqliteConnection("Data Source=" & FilePath & ";Pooling=False")
+        connection.Open()
+        connection.CreateFunction("GETDATE", Function() DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture))
+        Return connection
+    End Function
 
     Public Sub Start()
         Dim listener As New TcpListener(IPAddress.Loopback, 1433)
@@ -36,15 +44,18 @@ Public Class SqlServerStandIn
     End Sub
 
     ' One connection: a request (one message of one or more packets up to EOM), then its reply.
+    ' A transaction still open when the connection ends or is reset is rolled back.
     Private Sub Serve(client As TcpClient)
         Dim packetSize As Integer = 4096
+        Dim tx As SqliteConnection = Nothing
         Try
             Using client
                 Dim stream As NetworkStream = client.GetStream()
                 Do
-                    Dim type As Byte
-                    Dim message As Byte() = ReadMessage(stream, type)
+                    Dim type, status As Byte
+                    Dim message As Byte() = ReadMessage(stream, type, status)
                     If message Is Nothing Then Exit Do
+                    If (status And &H8) <> 0 Then EndTransaction(tx, "ROLLBACK")
                     Dim reply As New MemoryStream()
                     Dim w As New BinaryWriter(reply, Encoding.Unicode)
                     Select Case type
@@ -55,8 +66,9 @@ Public Class SqlServerStandIn
                             WriteLoginAck(w, packetSize)
                         Case &H1
                             Dim headers As Integer = BitConverter.ToInt32(message, 0)
-                            Execute(w, Encoding.Unicode.GetString(message, headers, message.Length - headers), New List(Of SqliteParameter), False)
-                        Case &H3 : ExecuteRpc(w, message)
+                            Execute(w, Encoding.Unicode.GetString(message, headers, message.Length - headers), New List(Of SqliteParameter), False, tx)
+                        Case &H3 : ExecuteRpc(w, message, tx)
+                        Case &HE : Transaction(w, message, tx)
                         Case &H6 : WriteDone(w, &HFD, DoneAttn, 0)
                         Case Else : Exit Do
                     End Select
@@ -64,14 +76,17 @@ Public Class SqlServerStandIn
                 Loop
             End Using
         Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is SocketException
+        Finally
+            EndTransaction(tx, "ROLLBACK")
         End Try
     End Sub
 
-    Private Shared Function ReadMessage(stream As Stream, ByRef type As Byte) As Byte()
+    Private Shared Function ReadMessage(stream As Stream, ByRef type As Byte, ByRef status As Byte) As Byte()
         Dim message As New MemoryStream()
         Do
             Dim header As Byte() = ReadExactly(stream, 8)
             If header Is Nothing Then Return Nothing
+            If message.Length = 0 Then status = header(1)
             type = header(0)
             Dim body As Byte() = ReadExactly(stream, (CInt(header(2)) << 8 Or header(3)) - 8)
             If body Is Nothing Then Return Nothing
@@ -154,6 +169,58 @@ Public Class SqlServerStandIn
         WriteBVarchar(w, oldValue)
     End Sub
 
+    ' TRANSACTION MANAGER request: TM_BEGIN_XACT (5) opens this client's own SQLite connection and
+    ' runs BEGIN there; TM_COMMIT_XACT (7) and TM_ROLLBACK_XACT (8) end it. The reply is ENVCHANGE 8,
+    ' 9 or 10 with the transaction descriptor, then DONE.
+    Private Sub Transaction(w As BinaryWriter, message As Byte(), ByRef tx As SqliteConnection)
+        Dim request As Integer = BitConverter.ToUInt16(message, BitConverter.ToInt32(message, 0))
+        Dim descriptor As Byte() = BitConverter.GetBytes(1L)
+        Try
+            If request = 5 Then
+                EndTransaction(tx, "ROLLBACK")
+                tx = OpenDatabase()
+                Run(tx, "BEGIN")
+                WriteTransactionChange(w, 8, descriptor, New Byte() {})
+            Else
+                EndTransaction(tx, If(request = 7, "COMMIT", "ROLLBACK"))
+                WriteTransactionChange(w, If(request = 7, CByte(9), CByte(10)), New Byte() {}, descriptor)
+            End If
+            WriteDone(w, &HFD, 0, 0)
+        Catch ex As SqliteException
+            WriteError(w, ex.Message)
+            WriteDone(w, &HFD, DoneError, 0)
+        End Try
+    End Sub
+
+    Private Shared Sub WriteTransactionChange(w As BinaryWriter, type As Byte, newValue As Byte(), oldValue As Byte())
+        w.Write(CByte(&HE3))
+        w.Write(CUShort(3 + newValue.Length + oldValue.Length))
+        w.Write(type)
+        w.Write(CByte(newValue.Length))
+        w.Write(newValue)
+        w.Write(CByte(oldValue.Length))
+        w.Write(oldValue)
+    End Sub
+
+    ' Ends the client's transaction, if it has one, with COMMIT or ROLLBACK and closes its
+    ' connection; closing undoes what a failed COMMIT left.
+    Private Shared Sub EndTransaction(ByRef tx As SqliteConnection, statement As String)
+        If tx Is Nothing Then Return
+        Try
+            Run(tx, statement)
+        Finally
+            tx.Dispose()
+            tx = Nothing
+        End Try
+    End Sub
+
+    Private Shared Sub Run(connection As SqliteConnection, statement As String)
+        Using cmd As SqliteCommand = connection.CreateCommand()
+            cmd.CommandText = statement
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
     Private Shared Sub WriteBVarchar(w As BinaryWriter, text As String)
         w.Write(CByte(text.Length))
         w.Write(Encoding.Unicode.GetBytes(text))
@@ -168,7 +235,7 @@ Public Class SqlServerStandIn
 
     ' RPC: sp_executesql. Its first parameter is the statement, the second the declarations, which
     ' are skipped; the rest are values bound by name.
-    Private Sub ExecuteRpc(w As BinaryWriter, message As Byte())
+    Private Sub ExecuteRpc(w As BinaryWriter, message As Byte(), tx As SqliteConnection)
         Dim p As Integer = BitConverter.ToInt32(message, 0)
         Dim nameLength As Integer = BitConverter.ToUInt16(message, p)
         p += If(nameLength = &HFFFF, 4, 2 + nameLength * 2) + 2
@@ -186,7 +253,7 @@ Public Class SqlServerStandIn
             End If
             index += 1
         End While
-        Execute(w, statement, parameters, True)
+        Execute(w, statement, parameters, True, tx)
     End Sub
 
     ' A parameter's TYPE_INFO and value: NVARCHAR (PLP when its max length is 0xFFFF) or INTN.
@@ -233,15 +300,16 @@ Public Class SqlServerStandIn
 
     ' Runs the SQL on SQLite and writes each result set (COLMETADATA, ROWs, DONE with the rows
     ' read), or one DONE with the rows changed, or an ERROR and a DONE with DONE_ERROR. In an RPC
-    ' each DONE is a DONEINPROC, and RETURNSTATUS and DONEPROC follow.
-    Private Sub Execute(w As BinaryWriter, sql As String, parameters As List(Of SqliteParameter), inProc As Boolean)
+    ' each DONE is a DONEINPROC, and RETURNSTATUS and DONEPROC follow. Inside a transaction it runs
+    ' on the client's own connection.
+    Private Sub Execute(w As BinaryWriter, sql As String, parameters As List(Of SqliteParameter), inProc As Boolean, tx As SqliteConnection)
         Dim token As Byte = If(inProc, CByte(&HFF), CByte(&HFD))
         Dim sets As New List(Of KeyValuePair(Of Byte(), Integer))
         Dim changed As Integer
         Dim status As Integer = 0
         Try
-            SyncLock DbLock
-                Using cmd As SqliteCommand = Db.CreateCommand()
+            SyncLock If(tx, DbLock)
+                Using cmd As SqliteCommand = If(tx, Db).CreateCommand()
                     cmd.CommandText = sql
                     cmd.Parameters.AddRange(parameters)
                     Using reader As SqliteDataReader = cmd.ExecuteReader()
