@@ -94,6 +94,41 @@ Public Class DvScanTests
         Assert.Empty(Query("SELECT * FROM TB_CHECK_SEQ WHERE [pds-number]=@p0 AND dvcheck=1", pds))
     End Sub
 
+    ''' <summary>
+    ''' The database fails at the last e-kanban (statements as the stand-in's SQLite takes them): the
+    ''' status query, or the second of the two updates. The screen must not crash, and no line of
+    ''' the order may stay saved as DV-checked.
+    ''' </summary>
+    <Theory>
+    <InlineData("status query fails")>
+    <InlineData("second update fails")>
+    Public Sub DatabaseErrorAtTheSaveLeavesNoLineSaved(fault As String)
+        Dim pds As String = NewName("DVE")
+        Dim order As List(Of OrderLine) = FgCheckedOrder(pds)
+        Dim dv As Global.LorviZa.Form5 = OpenDv()
+        Scan(dv.txtPDS, pds)
+        Scan(dv.txtSkid, Skid(order(0)))
+        Scan(dv.txtEKB, order(0).Ekb)
+        Scan(dv.txtSkid, Skid(order(1)))
+        If fault = "status query fails" Then
+            Execute("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN dvcheck TO dvcheck_off")
+        Else
+            Execute("INSERT INTO TB_CHECK_SEQ([pds-number],[line-no],[skid-barcode]) VALUES(@p0,2,@p1)", NewName("OLD"), Skid(order(1)))
+            Execute("CREATE UNIQUE INDEX UX_TEST_SKID ON TB_CHECK_SEQ([skid-barcode])")
+        End If
+        Try
+            Scan(dv.txtEKB, order(1).Ekb)
+        Finally
+            If fault = "status query fails" Then
+                Execute("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN dvcheck_off TO dvcheck")
+            Else
+                Execute("DROP INDEX UX_TEST_SKID")
+            End If
+        End Try
+
+        Assert.Empty(Query("SELECT * FROM TB_CHECK_SEQ WHERE [pds-number]=@p0 AND dvcheck=1", pds))
+    End Sub
+
     <Fact>
     Public Sub LockShowsAfterATickAndOnlyADvUserUnlocks()
         Dim supervisor As String = NewName("dv")
@@ -117,6 +152,15 @@ Public Class DvScanTests
             Assert.True(IsLocked("DV Scan"))
             Assert.True(OnUi(Function() login.Visible))
         Next
+        ' An unlock that the database refuses is neither announced nor left.
+        Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy TO UserBy_off")
+        Try
+            EnterLogin(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret")
+        Finally
+            Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy_off TO UserBy")
+        End Try
+        Assert.True(IsLocked("DV Scan"))
+        Assert.True(OnUi(Function() login.Visible))
 
         EnterLogin(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret")
         Assert.False(IsLocked("DV Scan"))

@@ -93,6 +93,43 @@ Public Class FgScanTests
         End If
     End Sub
 
+    ''' <summary>
+    ''' The database fails at the last tag (statements as the stand-in's SQLite takes them): the
+    ''' status query, or the second of the two inserts. The screen must not crash, and no line of
+    ''' the order may stay saved as FG-checked.
+    ''' </summary>
+    <Theory>
+    <InlineData("status query fails")>
+    <InlineData("second insert fails")>
+    Public Sub DatabaseErrorAtTheSaveLeavesNoLineSaved(fault As String)
+        Dim pds As String = NewName("FGE")
+        Dim order As List(Of OrderLine) = NewOrder(pds, 2)
+        Dim tags As String() = order.Select(Function(line) line.Material & "$" & line.Sequence & "$" & NewName("PO")).ToArray()
+        Dim fg As Global.LorviZa.Form2 = OpenFg()
+        Scan(fg.txtPDS, pds)
+        Scan(fg.txtEKB, order(0).Ekb)
+        Scan(fg.txtTAG, tags(0))
+        Scan(fg.txtEKB, order(1).Ekb)
+        If fault = "status query fails" Then
+            Execute("INSERT INTO TB_CHECK_SEQ([pds-number],[line-no]) VALUES(@p0,1)", pds)
+            Execute("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN fgcheck TO fgcheck_off")
+        Else
+            Execute("INSERT INTO TB_CHECK_SEQ([pds-number],[line-no],[tag007-number]) VALUES(@p0,2,@p1)", NewName("OLD"), tags(1))
+            Execute("CREATE UNIQUE INDEX UX_TEST_TAG ON TB_CHECK_SEQ([tag007-number])")
+        End If
+        Try
+            Scan(fg.txtTAG, tags(1))
+        Finally
+            If fault = "status query fails" Then
+                Execute("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN fgcheck_off TO fgcheck")
+            Else
+                Execute("DROP INDEX UX_TEST_TAG")
+            End If
+        End Try
+
+        Assert.Empty(Query("SELECT * FROM TB_CHECK_SEQ WHERE [pds-number]=@p0 AND fgcheck=1", pds))
+    End Sub
+
     <Fact>
     Public Sub LockShowsAfterATickAndOnlyAnFgUserUnlocks()
         Dim supervisor As String = NewName("fg")
@@ -115,6 +152,15 @@ Public Class FgScanTests
             Assert.True(IsLocked("FG Scan"))
             Assert.True(OnUi(Function() login.Visible))
         Next
+        ' An unlock that the database refuses is neither announced nor left.
+        Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy TO UserBy_off")
+        Try
+            EnterLogin(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret")
+        Finally
+            Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy_off TO UserBy")
+        End Try
+        Assert.True(IsLocked("FG Scan"))
+        Assert.True(OnUi(Function() login.Visible))
 
         EnterLogin(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret")
         Assert.False(IsLocked("FG Scan"))
