@@ -153,12 +153,7 @@ Public Class FgScanTests
             Assert.True(OnUi(Function() login.Visible))
         Next
         ' An unlock that the database refuses is neither announced nor left.
-        Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy TO UserBy_off")
-        Try
-            EnterLogin(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret")
-        Finally
-            Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy_off TO UserBy")
-        End Try
+        EnterLoginWhileTheUnlockFails(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret")
         Assert.True(IsLocked("FG Scan"))
         Assert.True(OnUi(Function() login.Visible))
 

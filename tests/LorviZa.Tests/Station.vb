@@ -85,6 +85,18 @@ Friend Module Station
         Click(unlockButton)
     End Sub
 
+    ''' <summary>
+    ''' EnterLogin while the unlock update fails: the stand-in's SQLite has no UserBy column then.
+    ''' </summary>
+    Friend Sub EnterLoginWhileTheUnlockFails(userBox As TextBox, passwordBox As TextBox, unlockButton As Button, user As String, password As String)
+        Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy TO UserBy_off")
+        Try
+            EnterLogin(userBox, passwordBox, unlockButton, user, password)
+        Finally
+            Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy_off TO UserBy")
+        End Try
+    End Sub
+
     ''' <summary>Waits up to five seconds, past a few ticks of the screens' 1.5 s timers.</summary>
     Friend Function WaitFor(condition As Func(Of Boolean)) As Boolean
         For i As Integer = 1 To 50
