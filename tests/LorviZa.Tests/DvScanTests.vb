@@ -95,9 +95,8 @@ Public Class DvScanTests
     End Sub
 
     ''' <summary>
-    ''' The database fails at the last e-kanban (statements as the stand-in's SQLite takes them): the
-    ''' status query, or the second of the two updates. The screen must not crash, and no line of
-    ''' the order may stay saved as DV-checked.
+    ''' The database fails at the last e-kanban: the status query, or the second of the two updates.
+    ''' The screen must not crash, and no line of the order may stay saved as DV-checked.
     ''' </summary>
     <Theory>
     <InlineData("status query fails")>
@@ -111,20 +110,12 @@ Public Class DvScanTests
         Scan(dv.txtEKB, order(0).Ekb)
         Scan(dv.txtSkid, Skid(order(1)))
         If fault = "status query fails" Then
-            Execute("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN dvcheck TO dvcheck_off")
+            WhileTheDatabaseFails("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN dvcheck TO dvcheck_off", "ALTER TABLE TB_CHECK_SEQ RENAME COLUMN dvcheck_off TO dvcheck",
+                                  Sub() Scan(dv.txtEKB, order(1).Ekb))
         Else
             Execute("INSERT INTO TB_CHECK_SEQ([pds-number],[line-no],[skid-barcode]) VALUES(@p0,2,@p1)", NewName("OLD"), Skid(order(1)))
-            Execute("CREATE UNIQUE INDEX UX_TEST_SKID ON TB_CHECK_SEQ([skid-barcode])")
+            WhileTheDatabaseFails("CREATE UNIQUE INDEX UX_TEST_SKID ON TB_CHECK_SEQ([skid-barcode])", "DROP INDEX UX_TEST_SKID", Sub() Scan(dv.txtEKB, order(1).Ekb))
         End If
-        Try
-            Scan(dv.txtEKB, order(1).Ekb)
-        Finally
-            If fault = "status query fails" Then
-                Execute("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN dvcheck_off TO dvcheck")
-            Else
-                Execute("DROP INDEX UX_TEST_SKID")
-            End If
-        End Try
 
         Assert.Empty(Query("SELECT * FROM TB_CHECK_SEQ WHERE [pds-number]=@p0 AND dvcheck=1", pds))
     End Sub
@@ -153,7 +144,8 @@ Public Class DvScanTests
             Assert.True(OnUi(Function() login.Visible))
         Next
         ' An unlock that the database refuses is neither announced nor left.
-        EnterLoginWhileTheUnlockFails(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret")
+        WhileTheDatabaseFails("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy TO UserBy_off", "ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy_off TO UserBy",
+                              Sub() EnterLogin(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret"))
         Assert.True(IsLocked("DV Scan"))
         Assert.True(OnUi(Function() login.Visible))
 

@@ -94,9 +94,8 @@ Public Class FgScanTests
     End Sub
 
     ''' <summary>
-    ''' The database fails at the last tag (statements as the stand-in's SQLite takes them): the
-    ''' status query, or the second of the two inserts. The screen must not crash, and no line of
-    ''' the order may stay saved as FG-checked.
+    ''' The database fails at the last tag: the status query, or the second of the two inserts.
+    ''' The screen must not crash, and no line of the order may stay saved as FG-checked.
     ''' </summary>
     <Theory>
     <InlineData("status query fails")>
@@ -112,20 +111,12 @@ Public Class FgScanTests
         Scan(fg.txtEKB, order(1).Ekb)
         If fault = "status query fails" Then
             Execute("INSERT INTO TB_CHECK_SEQ([pds-number],[line-no]) VALUES(@p0,1)", pds)
-            Execute("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN fgcheck TO fgcheck_off")
+            WhileTheDatabaseFails("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN fgcheck TO fgcheck_off", "ALTER TABLE TB_CHECK_SEQ RENAME COLUMN fgcheck_off TO fgcheck",
+                                  Sub() Scan(fg.txtTAG, tags(1)))
         Else
             Execute("INSERT INTO TB_CHECK_SEQ([pds-number],[line-no],[tag007-number]) VALUES(@p0,2,@p1)", NewName("OLD"), tags(1))
-            Execute("CREATE UNIQUE INDEX UX_TEST_TAG ON TB_CHECK_SEQ([tag007-number])")
+            WhileTheDatabaseFails("CREATE UNIQUE INDEX UX_TEST_TAG ON TB_CHECK_SEQ([tag007-number])", "DROP INDEX UX_TEST_TAG", Sub() Scan(fg.txtTAG, tags(1)))
         End If
-        Try
-            Scan(fg.txtTAG, tags(1))
-        Finally
-            If fault = "status query fails" Then
-                Execute("ALTER TABLE TB_CHECK_SEQ RENAME COLUMN fgcheck_off TO fgcheck")
-            Else
-                Execute("DROP INDEX UX_TEST_TAG")
-            End If
-        End Try
 
         Assert.Empty(Query("SELECT * FROM TB_CHECK_SEQ WHERE [pds-number]=@p0 AND fgcheck=1", pds))
     End Sub
@@ -153,7 +144,8 @@ Public Class FgScanTests
             Assert.True(OnUi(Function() login.Visible))
         Next
         ' An unlock that the database refuses is neither announced nor left.
-        EnterLoginWhileTheUnlockFails(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret")
+        WhileTheDatabaseFails("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy TO UserBy_off", "ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy_off TO UserBy",
+                              Sub() EnterLogin(login.TextBox1, login.TextBox2, login.Button1, supervisor, "secret"))
         Assert.True(IsLocked("FG Scan"))
         Assert.True(OnUi(Function() login.Visible))
 

@@ -85,18 +85,6 @@ Friend Module Station
         Click(unlockButton)
     End Sub
 
-    ''' <summary>
-    ''' EnterLogin while the unlock update fails: the stand-in's SQLite has no UserBy column then.
-    ''' </summary>
-    Friend Sub EnterLoginWhileTheUnlockFails(userBox As TextBox, passwordBox As TextBox, unlockButton As Button, user As String, password As String)
-        Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy TO UserBy_off")
-        Try
-            EnterLogin(userBox, passwordBox, unlockButton, user, password)
-        Finally
-            Execute("ALTER TABLE TB_MENU_LOCK RENAME COLUMN UserBy_off TO UserBy")
-        End Try
-    End Sub
-
     ''' <summary>Waits up to five seconds, past a few ticks of the screens' 1.5 s timers.</summary>
     Friend Function WaitFor(condition As Func(Of Boolean)) As Boolean
         For i As Integer = 1 To 50
@@ -140,6 +128,19 @@ Friend Module Station
         Next
         Return cmd
     End Function
+
+    ''' <summary>
+    ''' Takes a step while one statement, as the stand-in's SQLite takes it, makes some of the
+    ''' program's SQL fail; another statement undoes it afterwards.
+    ''' </summary>
+    Friend Sub WhileTheDatabaseFails(breakSql As String, undoSql As String, stepTaken As Action)
+        Execute(breakSql)
+        Try
+            stepTaken()
+        Finally
+            Execute(undoSql)
+        End Try
+    End Sub
 
     Friend Function IsLocked(menuName As String) As Boolean
         Return CBool(Query("SELECT IsLocked FROM TB_MENU_LOCK WHERE MenuName=@p0", menuName)(0)(0))
