@@ -79,13 +79,13 @@ Public Class DVLogin
     End Sub
 
     Private Sub TextBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox1.KeyPress
-        If e.KeyChar = Chr(13) AndAlso TextBox1.Text <> "" Then
+        If e.KeyChar = ChrW(Keys.Enter) AndAlso TextBox1.Text <> "" Then
             TextBox2.Focus()
         End If
     End Sub
 
     Private Sub TextBox2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox2.KeyPress
-        If e.KeyChar = Chr(13) AndAlso TextBox2.Text <> "" Then
+        If e.KeyChar = ChrW(Keys.Enter) AndAlso TextBox2.Text <> "" Then
             Button1.Focus()
         End If
     End Sub

@@ -107,7 +107,7 @@ Public Class FGLogin
     End Sub
 
     Private Sub TextBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox1.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             If TextBox1.Text <> "" Then
                 TextBox2.Focus()
             End If
@@ -115,7 +115,7 @@ Public Class FGLogin
     End Sub
 
     Private Sub TextBox2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox2.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             If TextBox2.Text <> "" Then
                 Button1.Focus()
             End If

@@ -55,7 +55,7 @@ Public Class Form2
         Return PartInfos
     End Function
     Private Sub txtEKB_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtEKB.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             If txtEKB.Text <> "" Then
                 ' The expected e-kanban is the part number without hyphens, e.g. part "AB-12-3"
                 ' expects "AB123". The match is exact and case-sensitive.
@@ -85,7 +85,7 @@ Public Class Form2
         End If
     End Sub
     Private Sub txtPDS_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPDS.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             Dim pds As String = txtPDS.Text.Trim()
 
             If pds = "" Then
@@ -194,7 +194,7 @@ Public Class Form2
         End If
     End Sub
     Private Sub txtTAG_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtTAG.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             If txtTAG.Text <> "" Then
                 ' A tag already saved for any order is rejected before the list is checked.
                 If GetTAG007_FG(txtTAG.Text) = True Then

@@ -596,9 +596,8 @@ Public Class Form3
 
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
         If ListView1.Items.Count > 0 Then
-            ' 4 shows Yes/No buttons, and 6 is the Yes result.
-            Dim result = MsgBox("ข้อมูลยังไม่บันทึก" & vbNewLine & " คุณต้องการออกจากหน้านี้" & vbNewLine & "ใช่หรือไม่?", 4)
-            If result = 6 Then
+            Dim result = MsgBox("ข้อมูลยังไม่บันทึก" & vbNewLine & " คุณต้องการออกจากหน้านี้" & vbNewLine & "ใช่หรือไม่?", MsgBoxStyle.YesNo)
+            If result = MsgBoxResult.Yes Then
                 Form1.Show()
                 ' Close raises Closed, which also shows the owner if there is one.
                 Me.Close()

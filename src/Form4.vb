@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class Form4
     Private Sub txtPDS_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPDS.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             Dim pds As String = txtPDS.Text.Trim()
             ListView1.Items.Clear()
             If pds = "" Then

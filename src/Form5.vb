@@ -66,7 +66,7 @@ Public Class Form5
         Return partList
     End Function
     Private Sub txtSkid_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtSkid.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             If txtSkid.Text <> "" Then
                 Try
                     Dim Part As String = lbPart.Text.Replace("-", "")
@@ -142,7 +142,7 @@ Public Class Form5
     End Sub
 
     Private Sub txtPDS_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPDS.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             ' Only the order query below uses the trimmed value. The existence and status checks
             ' are given txtPDS.Text as typed.
             Dim PDSNo As String = txtPDS.Text.Trim()
@@ -590,7 +590,7 @@ Public Class Form5
     ''' "1234567". The comparison is exact and case-sensitive.
     ''' </summary>
     Private Sub txtEKB_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtEKB.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             If txtEKB.Text <> "" Then
                 Dim Partcode As String = lbPart.Text.Replace("-", "")
                 If txtEKB.Text = Partcode Then

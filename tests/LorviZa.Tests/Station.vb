@@ -65,7 +65,7 @@ Friend Module Station
     Friend Sub Scan(box As TextBox, text As String)
         OnUi(Sub()
                  box.Text = text
-                 GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, New Object() {New KeyPressEventArgs(ChrW(13))})
+                 GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, New Object() {New KeyPressEventArgs(ChrW(Keys.Enter))})
              End Sub)
     End Sub
 
