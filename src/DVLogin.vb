@@ -65,7 +65,7 @@ Public Class DVLogin
                 End Using
 
             Catch objException As SqlClient.SqlException
-                MsgBox(objException.Message.ToString)
+                MsgBox(objException.Message)
             End Try
         End Using
         Return False

@@ -92,7 +92,7 @@ Public Class FGLogin
                 End Using
 
             Catch objException As SqlClient.SqlException
-                MsgBox(objException.Message.ToString)
+                MsgBox(objException.Message)
                 CheckUSER = False
             End Try
         End Using

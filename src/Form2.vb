@@ -59,7 +59,7 @@ Public Class Form2
             If txtEKB.Text <> "" Then
                 ' The expected e-kanban is the part number without hyphens, e.g. part "AB-12-3"
                 ' expects "AB123". The match is exact and case-sensitive.
-                Dim EBKTolnk As String = CStr(lbPart.Text).Replace("-", "")
+                Dim EBKTolnk As String = lbPart.Text.Replace("-", "")
 
                 If txtEKB.Text = EBKTolnk Then
                     Dim mess As String = "EBK :" + txtEKB.Text + " ถูกต้อง!"
@@ -416,7 +416,7 @@ Public Class Form2
             conn.Close()
         Catch sqlexc As SqlException
             conn.Close()
-            MsgBox(sqlexc.Message.ToString)
+            MsgBox(sqlexc.Message)
         End Try
     End Function
     Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
@@ -453,7 +453,7 @@ Public Class Form2
             conn.Close()
         Catch sqlexc As SqlException
             conn.Close()
-            MsgBox(sqlexc.Message.ToString)
+            MsgBox(sqlexc.Message)
         End Try
     End Function
     ''' <summary>
@@ -504,7 +504,7 @@ Public Class Form2
             conn.Close()
         Catch sqlexc As SqlException
             conn.Close()
-            MsgBox(sqlexc.Message.ToString)
+            MsgBox(sqlexc.Message)
         End Try
     End Function
     Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
@@ -550,7 +550,7 @@ Public Class Form2
                     End If
                 End Using
             Catch sqlexc As SqlException
-                MsgBox(sqlexc.Message.ToString)
+                MsgBox(sqlexc.Message)
                 Return False
             End Try
         End Using

@@ -173,7 +173,7 @@ Public Class Form3
                             item.SubItems.Add(dr("kanban-no").ToString)
                             ' Chk starts as "0". Tag and EKB start empty and are filled only when
                             ' a TAG is accepted.
-                            item.SubItems.Add(CStr(0))
+                            item.SubItems.Add("0")
                             item.SubItems.Add(dr("material").ToString)
                             item.SubItems.Add("")
                             item.SubItems.Add("")
@@ -463,7 +463,7 @@ Public Class Form3
             cn.Close()
         Catch ex As SqlException
             cn.Close()
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
     End Function
 
@@ -505,7 +505,7 @@ Public Class Form3
             cn.Close()
         Catch ex As SqlException
             cn.Close()
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
     End Function
     ''' <summary>
@@ -585,7 +585,7 @@ Public Class Form3
             cn.Close()
         Catch ex As SqlException
             cn.Close()
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
     End Function
 
@@ -678,7 +678,7 @@ Public Class Form3
                     End If
                 End Using
             Catch ex As SqlException
-                MsgBox(ex.Message.ToString)
+                MsgBox(ex.Message)
                 Return False
             End Try
         End Using

@@ -131,7 +131,7 @@ Public Class Form5
                         MsgBox(TextSkid)
                     End If
                 Catch ex As Exception
-                    MsgBox(ex.Message.ToString)
+                    MsgBox(ex.Message)
                 End Try
             End If
 
@@ -314,7 +314,7 @@ Public Class Form5
             conn.Close()
         Catch EX As SqlException
             conn.Close()
-            MsgBox(EX.Message.ToString)
+            MsgBox(EX.Message)
         End Try
 
         Return TestTAG007
@@ -357,7 +357,7 @@ Public Class Form5
             conn.Close()
         Catch EX As SqlException
             conn.Close()
-            MsgBox(EX.Message.ToString)
+            MsgBox(EX.Message)
         End Try
         Return TestPDS
 
@@ -382,7 +382,7 @@ Public Class Form5
 
                     Using reader As SqlDataReader = command.ExecuteReader
                         If reader.Read Then
-                            Return CType(CType(reader("dvcheck"), Object).ToString, Boolean)
+                            Return CBool(reader("dvcheck").ToString)
                         Else
                             Return False
                         End If
@@ -411,7 +411,7 @@ Public Class Form5
 
                     Using reader As SqlDataReader = command.ExecuteReader
                         If reader.Read Then
-                            Return CType(CType(reader("fgcheck"), Object).ToString, Boolean)
+                            Return CBool(reader("fgcheck").ToString)
                         Else
                             Return False
                         End If
@@ -445,7 +445,7 @@ Public Class Form5
             conn.Close()
         Catch EX As SqlException
             conn.Close()
-            MsgBox(EX.Message.ToString)
+            MsgBox(EX.Message)
         End Try
         Return TestPDS
     End Function
@@ -551,7 +551,7 @@ Public Class Form5
                     End If
                 End Using
             Catch ex As SqlException
-                MsgBox(ex.Message.ToString)
+                MsgBox(ex.Message)
                 Return False
             End Try
         End Using
