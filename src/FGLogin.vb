@@ -39,9 +39,7 @@ Public Class FGLogin
 
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim CK As Boolean
-        CK = CheckUSER(TextBox1.Text, TextBox2.Text)
-        If CK = True Then
+        If CheckUSER(TextBox1.Text, TextBox2.Text) Then
             Call GetIPAddress()
             Dim cnstr As SqlConnection = New SqlConnection
             Dim cmdsql As SqlCommand = New SqlCommand

@@ -226,11 +226,10 @@ Public Class Form2
                         Exit Sub
                     End If
                 Next
-                Dim Component_Barcode As String = txtTAG.Text
                 ' A tag must split on "$" into exactly three parts: material, sequence and PO. For
                 ' example "M1$07$P9" gives three parts, while "M1$07" gives two and is rejected.
                 ' Only the first part is compared.
-                Dim barcode() As String = Component_Barcode.Split("$")
+                Dim barcode() As String = txtTAG.Text.Split("$")
                 If barcode.Length <> 3 Then
                     Dim msgError As String = "TAG : " + txtTAG.Text + " Format ไม่ถูกต้อง!"
 
@@ -246,8 +245,6 @@ Public Class Form2
                 ' Always true after the length check above.
                 If barcode.Length = 3 Then
                     Dim SAP As String = barcode(0)
-                    Dim SEQ As String = barcode(1)
-                    Dim PO As String = barcode(2)
                     If SAP = lbSAP.Text Then
                         Dim mess As String = "TAG : " + txtTAG.Text + " ถูกต้อง!"
                         GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "OK", mess, "FG")
@@ -275,14 +272,6 @@ Public Class Form2
                                 ' yet the success log and reset below still run.
                                 If CheckPDS_FG_Status(txtPDS.Text) = False Then
                                     For rowIndex As Integer = 0 To ListView1.Items.Count - 1
-                                        Dim sq As String = ListView1.Items(rowIndex).SubItems(0).Text
-                                        Dim ln As String = ListView1.Items(rowIndex).SubItems(1).Text
-                                        Dim sa As String = ListView1.Items(rowIndex).SubItems(2).Text
-                                        Dim kb As String = ListView1.Items(rowIndex).SubItems(3).Text
-                                        Dim ch As String = ListView1.Items(rowIndex).SubItems(4).Text
-                                        Dim ep As String = ListView1.Items(rowIndex).SubItems(5).Text
-                                        Dim tg As String = ListView1.Items(rowIndex).SubItems(6).Text
-                                        Dim ek As String = ListView1.Items(rowIndex).SubItems(7).Text
                                         Dim sqlConnectionn = New SqlConnection()
                                         Dim sqlCommand = New SqlCommand()
                                         Try
@@ -313,11 +302,8 @@ Public Class Form2
                                     Dim sqlTransaction As SqlTransaction = sqlConnectionn.BeginTransaction()
                                     For rowIndex As Integer = 0 To ListView1.Items.Count - 1
                                         Dim sq As String = ListView1.Items(rowIndex).SubItems(0).Text
-                                        Dim ln As String = ListView1.Items(rowIndex).SubItems(1).Text
                                         Dim sa As String = ListView1.Items(rowIndex).SubItems(2).Text
                                         Dim kb As String = ListView1.Items(rowIndex).SubItems(3).Text
-                                        Dim ch As String = ListView1.Items(rowIndex).SubItems(4).Text
-                                        Dim ep As String = ListView1.Items(rowIndex).SubItems(5).Text
                                         Dim tg As String = ListView1.Items(rowIndex).SubItems(6).Text
                                         Dim ek As String = ListView1.Items(rowIndex).SubItems(7).Text
                                         Dim sqlCommand = New SqlCommand()
@@ -326,7 +312,6 @@ Public Class Form2
                                         ' Columns go into the insert as follows: column 0
                                         ' (line-no) to @line, 2 (sequence) to @seq, 3 (kanban-no)
                                         ' to [part-code], 6 to the tag and 7 to the e-kanban.
-                                        ' Columns 1, 4 and 5 are read but not written.
                                         sqlCommand.CommandText = "INSERT INTO TB_CHECK_SEQ([pds-number],[line-no],[ekb-number],[part-code],[tag007-number],sequence,fgcheck,[fgcheck-date])VALUES(@pds,@line,@ekb,@part,@tag,@seq,1,GETDATE())"
                                         sqlCommand.Parameters.AddWithValue("@pds", txtPDS.Text)
                                         sqlCommand.Parameters.AddWithValue("@line", sq)
@@ -401,8 +386,7 @@ Public Class Form2
     ''' current one.
     ''' </summary>
     Function GetTAG007_FG(ByVal TAG007 As String) As Boolean
-        Dim ConnString As String = GetSQL.ConnectString
-        Dim conn As New SqlConnection(ConnString)
+        Dim conn As New SqlConnection(GetSQL.ConnectString)
         Try
             conn.Open()
             Dim StrSQL As String = "SELECT * FROM TB_CHECK_SEQ where [tag007-number]=@tag and fgcheck=1"
@@ -438,8 +422,7 @@ Public Class Form2
     ''' SqlException, the function ends without Return and yields False.
     ''' </summary>
     Function CheckPDS(ByVal PDS As String) As Boolean
-        Dim ConnString As String = GetSQL.ConnectString
-        Dim conn As New SqlConnection(ConnString)
+        Dim conn As New SqlConnection(GetSQL.ConnectString)
         Try
             conn.Open()
             Dim StrSQL As String = "SELECT * FROM TB_CHECK_SEQ WHERE [pds-number]=@pds "
@@ -461,8 +444,7 @@ Public Class Form2
     ''' reads as "True" or "False"; a NULL reads as "", which CBool cannot convert.
     ''' </summary>
     Function CheckPDS_FG_Status(ByVal PDS As String) As Boolean
-        Dim ConnString As String = GetSQL.ConnectString
-        Using conn As New SqlConnection(ConnString)
+        Using conn As New SqlConnection(GetSQL.ConnectString)
             Try
                 conn.Open()
 
@@ -489,8 +471,7 @@ Public Class Form2
     ''' SqlException, it yields False.
     ''' </summary>
     Function CheckPDS_SCP(ByVal PDS As String) As Boolean
-        Dim ConnString As String = GetSQL.ConnectString
-        Dim conn As New SqlConnection(ConnString)
+        Dim conn As New SqlConnection(GetSQL.ConnectString)
         Try
             conn.Open()
             Dim StrSQL As String = "SELECT * FROM TB_SCP_ORDER WHERE [pds-number]=@pds "
@@ -534,8 +515,7 @@ Public Class Form2
     ''' database error therefore leaves the station unlocked.
     ''' </summary>
     Private Function CheckLOCK() As Boolean
-        Dim connectionString As String = GetSQL.ConnectString
-        Using conn As New SqlConnection(connectionString)
+        Using conn As New SqlConnection(GetSQL.ConnectString)
             Try
                 conn.Open()
                 ' The menu name must match the one LOCK writes.

@@ -106,7 +106,6 @@ Public Class Form3
 
     ' Check PDS in Database
     Private Sub txtPDS_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPDS.KeyPress
-        Dim PDS_Number As String
         Dim pds As String
         Dim d_cmd As SqlCommand
         If e.KeyChar = ChrW(Keys.Enter) Then
@@ -267,17 +266,13 @@ Public Class Form3
                     End If
                 Next row
 
-                Dim strSplit As String
                 Dim ArrSplit() As String
                 Dim PartNo As String
-                Dim ToTal As String
-                Dim Line As String
 
-                strSplit = txtTAG.Text
-                ' A TAG must have exactly three "$"-separated fields. For example, "M100$2$50"
-                ' gives PartNo "M100", Line "2" and ToTal "50". Only the first field is compared,
-                ' against the current row's SAP material.
-                ArrSplit = strSplit.Split("$")
+                ' A TAG must have exactly three "$"-separated fields: material, sequence and PO,
+                ' for example "M100$2$50". Only the first field is compared, against the current
+                ' row's SAP material.
+                ArrSplit = txtTAG.Text.Split("$")
                 If ArrSplit.Length <> 3 Then
                     Dim dx As String
                     dx = "TAG : " & txtTAG.Text & " Format ไม่ถูกต้อง!"
@@ -288,8 +283,6 @@ Public Class Form3
                 End If
                 If ArrSplit.Length = 3 Then
                     PartNo = ArrSplit(0)
-                    Line = ArrSplit(1)
-                    ToTal = ArrSplit(2)
 
                     If PartNo = lbSAP.Text Then
                         Dim ss As String
@@ -311,7 +304,7 @@ Public Class Form3
                         ' CurrentRow.
                         If CurrentRow = ListView1.Items.Count - 1 Then
                             Dim itr As Integer
-                            Dim line1 As String, Part1 As String, kbn1 As String, ekb1 As String, seq1 As String, sap As String, tag As String, dvchk As String
+                            Dim line1 As String, kbn1 As String, ekb1 As String, seq1 As String, tag As String
                             'Check PDS 
                             If CheckPDS(txtPDS.Text) = True Then
                                 'Insert Check
@@ -319,15 +312,6 @@ Public Class Form3
                                     ' The UPDATE does not depend on the row, so each pass repeats
                                     ' the same statement for every TB_CHECK_SEQ row of the PDS.
                                     For itr = 0 To ListView1.Items.Count - 1
-                                        line1 = ListView1.Items(itr).SubItems(0).Text
-                                        Part1 = ListView1.Items(itr).SubItems(1).Text
-                                        seq1 = ListView1.Items(itr).SubItems(2).Text
-                                        kbn1 = ListView1.Items(itr).SubItems(3).Text
-                                        dvchk = ListView1.Items(itr).SubItems(4).Text
-                                        sap = ListView1.Items(itr).SubItems(5).Text
-                                        tag = ListView1.Items(itr).SubItems(6).Text
-                                        ekb1 = ListView1.Items(itr).SubItems(7).Text
-
                                         ' Each statement gets its own connection, closed in
                                         ' Finally. On an exception the message is shown and the
                                         ' handler exits. The remaining rows are not written, no
@@ -361,11 +345,8 @@ Public Class Form3
                                     Dim mytran As SqlTransaction = myconn.BeginTransaction()
                                     For itr = 0 To ListView1.Items.Count - 1
                                         line1 = ListView1.Items(itr).SubItems(0).Text
-                                        Part1 = ListView1.Items(itr).SubItems(1).Text
                                         seq1 = ListView1.Items(itr).SubItems(2).Text
                                         kbn1 = ListView1.Items(itr).SubItems(3).Text
-                                        dvchk = ListView1.Items(itr).SubItems(4).Text
-                                        sap = ListView1.Items(itr).SubItems(5).Text
                                         tag = ListView1.Items(itr).SubItems(6).Text
                                         ekb1 = ListView1.Items(itr).SubItems(7).Text
 
@@ -447,8 +428,7 @@ Public Class Form3
         ' Returns True only when a row with this tag and dvcheck=1 exists. When nothing is found,
         ' or after a SqlException has been shown, the function ends without Return and yields
         ' False. Other exception types propagate.
-        Dim sqlconn As String = GetSQL.ConnectString
-        Dim cn As New SqlConnection(sqlconn)
+        Dim cn As New SqlConnection(GetSQL.ConnectString)
 
         Try
             cn.Open()
@@ -489,8 +469,7 @@ Public Class Form3
 
         ' True when any TB_CHECK_SEQ row exists for the PDS. It returns False when none exists or
         ' after a SqlException.
-        Dim sqlconn As String = GetSQL.ConnectString
-        Dim cn As New SqlConnection(sqlconn)
+        Dim cn As New SqlConnection(GetSQL.ConnectString)
 
         Try
             cn.Open()
@@ -514,8 +493,7 @@ Public Class Form3
     ''' </summary>
     Public Function CheckPDS_DV_Status(ByVal PDS As String) As Boolean
 
-        Dim sqlconn As String = GetSQL.ConnectString
-        Using cn As New SqlConnection(sqlconn)
+        Using cn As New SqlConnection(GetSQL.ConnectString)
             Try
                 cn.Open()
                 Dim sqlstr As String = "SELECT dvcheck FROM TB_CHECK_SEQ WHERE [pds-number] = @pds group by [pds-number],dvcheck ORDER BY dvcheck"
@@ -541,8 +519,7 @@ Public Class Form3
     ''' </summary>
     Public Function CheckPDS_FG_Status(ByVal PDS As String) As Boolean
 
-        Dim sqlconn As String = GetSQL.ConnectString
-        Using cn As New SqlConnection(sqlconn)
+        Using cn As New SqlConnection(GetSQL.ConnectString)
             Try
                 cn.Open()
                 Dim sqlstr As String = "SELECT fgcheck FROM TB_CHECK_SEQ WHERE [pds-number] = @pds group by [pds-number],fgcheck "
@@ -569,8 +546,7 @@ Public Class Form3
     ''' </summary>
     Public Function CheckPDS_SCP(ByVal PDS As String) As Boolean
 
-        Dim sqlconn As String = GetSQL.ConnectString
-        Dim cn As New SqlConnection(sqlconn)
+        Dim cn As New SqlConnection(GetSQL.ConnectString)
 
         Try
             cn.Open()
@@ -664,8 +640,7 @@ Public Class Form3
     ''' A missing row, a NULL value or a SqlException all count as unlocked.
     ''' </summary>
     Private Function CheckLOCK() As Boolean
-        Dim connString As String = GetSQL.ConnectString
-        Using conn As New SqlClient.SqlConnection(connString)
+        Using conn As New SqlClient.SqlConnection(GetSQL.ConnectString)
             Try
                 conn.Open()
                 Dim sqlstr As String = "SELECT IsLocked FROM TB_MENU_LOCK WHERE MenuName='DV Scan'"

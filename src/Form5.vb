@@ -69,10 +69,8 @@ Public Class Form5
         If e.KeyChar = ChrW(Keys.Enter) Then
             If txtSkid.Text <> "" Then
                 Try
-                    Dim Part As String = lbPart.Text.Replace("-", "")
-
                     ' A skid label holds four fields split on "$": line number, part number with
-                    ' dashes, a third field that is read but never compared, and a value compared
+                    ' dashes, a third field that is not compared, and a value compared
                     ' to lbSeq. For example "2$12-345$X$7" passes only when lbNo is 2, lbPart is
                     ' "12-345" and lbSeq is "7". Any other field count is treated as a bad format.
                     Dim Pattern As String() = txtSkid.Text.Split("$")
@@ -81,7 +79,6 @@ Public Class Form5
                     If Pattern.Length = 4 AndAlso IsNumeric(Pattern(0)) Then
                         Dim SkidNo As Integer = Pattern(0)
                         Dim Skid As String = Pattern(1)
-                        Dim Seq As String = Pattern(2)
                         Dim strQR_Code As String = Pattern(3)
 
                         If SkidNo = lbNo.Text Then
@@ -298,8 +295,7 @@ Public Class Form5
     ''' </summary>
     Public Function GetTAG007_DV(ByVal TAG007 As String) As Boolean
         Dim TestTAG007 As Boolean
-        Dim connString As String = GetSQL.ConnectString
-        Dim conn As SqlConnection = New SqlConnection(connString)
+        Dim conn As SqlConnection = New SqlConnection(GetSQL.ConnectString)
         Try
             conn.Open()
             Dim query As String = "SELECT * FROM TB_CHECK_SEQ where [tag007-number]=@tag" & " and dvcheck=1"
@@ -341,8 +337,7 @@ Public Class Form5
     ''' </summary>
     Public Function CheckPDS(ByVal PDS As String) As Boolean
         Dim TestPDS As Boolean
-        Dim connString As String = GetSQL.ConnectString
-        Dim conn As SqlConnection = New SqlConnection(connString)
+        Dim conn As SqlConnection = New SqlConnection(GetSQL.ConnectString)
         Try
             conn.Open()
             Dim query As String = "SELECT * FROM TB_CHECK_SEQ WHERE [pds-number]=@pds "
@@ -369,8 +364,7 @@ Public Class Form5
     ''' SqlException handler. A SqlException gives False.
     ''' </summary>
     Public Function CheckPDS_DV_Status(ByVal PDS As String) As Boolean
-        Dim connString As String = GetSQL.ConnectString
-        Using conn As SqlConnection = New SqlConnection(connString)
+        Using conn As SqlConnection = New SqlConnection(GetSQL.ConnectString)
             Try
                 conn.Open()
 
@@ -398,8 +392,7 @@ Public Class Form5
     ''' Same rules as CheckPDS_DV_Status, applied to fgcheck, but without the ORDER BY.
     ''' </summary>
     Public Function CheckPDS_FG_Status(ByVal PDS As String) As Boolean
-        Dim connString As String = GetSQL.ConnectString
-        Using conn As SqlConnection = New SqlConnection(connString)
+        Using conn As SqlConnection = New SqlConnection(GetSQL.ConnectString)
             Try
                 conn.Open()
 
@@ -429,8 +422,7 @@ Public Class Form5
     ''' </summary>
     Public Function CheckPDS_SCP(ByVal PDS As String) As Boolean
         Dim TestPDS As Boolean
-        Dim connString As String = GetSQL.ConnectString
-        Dim conn As SqlConnection = New SqlConnection(connString)
+        Dim conn As SqlConnection = New SqlConnection(GetSQL.ConnectString)
         Try
             conn.Open()
             Dim query As String = "SELECT * FROM TB_SCP_ORDER WHERE [pds-number]=@pds "
@@ -536,8 +528,7 @@ Public Class Form5
     ''' A missing row, a NULL value or a SqlException all count as unlocked.
     ''' </summary>
     Private Function CheckLOCK() As Boolean
-        Dim connString As String = GetSQL.ConnectString
-        Using conn As SqlConnection = New SqlConnection(connString)
+        Using conn As SqlConnection = New SqlConnection(GetSQL.ConnectString)
             Try
                 conn.Open()
 
@@ -625,15 +616,8 @@ Public Class Form5
                                     Dim sqlTransaction As SqlTransaction = sqlConn.BeginTransaction()
                                     For L = 0 To ListView1.Items.Count - 1
                                         Dim line As String = ListView1.Items(L).SubItems(0).Text
-                                        Dim part As String = ListView1.Items(L).SubItems(1).Text
                                         Dim seq As String = ListView1.Items(L).SubItems(2).Text
-                                        Dim KB As String = ListView1.Items(L).SubItems(3).Text
-
-                                        Dim EKBQuery As String = ListView1.Items(L).SubItems(4).Text
-                                        Dim Qty As String = ListView1.Items(L).SubItems(5).Text
                                         Dim Skid As String = ListView1.Items(L).SubItems(6).Text
-
-                                        Dim EKB As String = ListView1.Items(L).SubItems(7).Text
 
                                         Dim sqlCmd As New SqlCommand()
 
@@ -672,11 +656,8 @@ Public Class Form5
                                 Dim sqlTransaction As SqlTransaction = sqlConn.BeginTransaction()
                                 For L = 0 To ListView1.Items.Count - 1
                                     Dim line As String = ListView1.Items(L).SubItems(0).Text
-                                    Dim part As String = ListView1.Items(L).SubItems(1).Text
                                     Dim Seq As String = ListView1.Items(L).SubItems(2).Text
                                     Dim KB As String = ListView1.Items(L).SubItems(3).Text
-                                    Dim EKBQuery As String = ListView1.Items(L).SubItems(4).Text
-                                    Dim Qty As String = ListView1.Items(L).SubItems(5).Text
                                     Dim Skid As String = ListView1.Items(L).SubItems(6).Text
 
                                     Dim EKB As String = ListView1.Items(L).SubItems(7).Text

@@ -14,17 +14,6 @@ Module GetSQL
         ' Establish the connection
         Dim ConnectionDB As New SqlConnection(ConnectString)
 
-        Dim pPDS As String = sPds
-        Dim pLineNo As String = sLineNo
-        Dim pSequence As String = sSequence
-        Dim pBarcodeType As String = sBarcodeType
-        Dim pBarcode As String = sBarcode
-        Dim pTypeMessage As String = sTypeMessage
-        Dim pMessage As String = sMessage
-        Dim pDepartment As String = sDepartment
-
-        ' Counter for records affected
-        Dim RecordsAffected As Integer
         ' String sqlCmd used for creating the SQL command Insert into text
         Dim sqlCmd As String
         ' Create the INSERT SQL command String
@@ -34,17 +23,17 @@ Module GetSQL
         Dim cmdAddRecord As New SqlCommand(sqlCmd, ConnectionDB)
         ' If(x, "") sends an empty string in place of Nothing. A parameter whose value is Nothing
         ' counts as not supplied, and the insert would fail.
-        cmdAddRecord.Parameters.AddWithValue("@pds", If(pPDS, ""))
-        cmdAddRecord.Parameters.AddWithValue("@lineno", If(pLineNo, ""))
-        cmdAddRecord.Parameters.AddWithValue("@sequence", If(pSequence, ""))
-        cmdAddRecord.Parameters.AddWithValue("@barcodetype", If(pBarcodeType, ""))
-        cmdAddRecord.Parameters.AddWithValue("@barcode", If(pBarcode, ""))
-        cmdAddRecord.Parameters.AddWithValue("@typemessage", If(pTypeMessage, ""))
-        cmdAddRecord.Parameters.AddWithValue("@message", If(pMessage, ""))
-        cmdAddRecord.Parameters.AddWithValue("@department", If(pDepartment, ""))
+        cmdAddRecord.Parameters.AddWithValue("@pds", If(sPds, ""))
+        cmdAddRecord.Parameters.AddWithValue("@lineno", If(sLineNo, ""))
+        cmdAddRecord.Parameters.AddWithValue("@sequence", If(sSequence, ""))
+        cmdAddRecord.Parameters.AddWithValue("@barcodetype", If(sBarcodeType, ""))
+        cmdAddRecord.Parameters.AddWithValue("@barcode", If(sBarcode, ""))
+        cmdAddRecord.Parameters.AddWithValue("@typemessage", If(sTypeMessage, ""))
+        cmdAddRecord.Parameters.AddWithValue("@message", If(sMessage, ""))
+        cmdAddRecord.Parameters.AddWithValue("@department", If(sDepartment, ""))
         Try
             ConnectionDB.Open()
-            RecordsAffected = cmdAddRecord.ExecuteNonQuery()
+            cmdAddRecord.ExecuteNonQuery()
         Catch insert_error As Exception
             ' Failures in Open or the insert are only shown to the user and not rethrown, so the
             ' caller cannot tell whether the row was written.
