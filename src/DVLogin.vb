@@ -23,12 +23,12 @@ Public Class DVLogin
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If CheckUSER(TextBox1.Text, TextBox2.Text) Then
             Call GetIPAddress()
-            Dim cnstr As SqlConnection = New SqlConnection
+            Dim conn As SqlConnection = New SqlConnection
             Dim cmdsql As SqlCommand = New SqlCommand
             Try
-                cnstr.ConnectionString = GetSQL.ConnectString
-                cnstr.Open()
-                cmdsql.Connection = cnstr
+                conn.ConnectionString = GetSQL.ConnectString
+                conn.Open()
+                cmdsql.Connection = conn
                 cmdsql.CommandText = "UPDATE TB_MENU_LOCK SET IsLocked=0,UserBy=@UserBy,HostBy=@HostBy,IPAddress=@IPAddress,LockedTime=GETDATE() WHERE [MenuName]='DV Scan'"
                 cmdsql.Parameters.Add(New SqlParameter("@UserBy", TextBox1.Text))
                 cmdsql.Parameters.Add(New SqlParameter("@HostBy", If(Host, "")))
@@ -43,7 +43,7 @@ Public Class DVLogin
             Catch ex As Exception
                 MessageBox.Show("Error..." + ex.Message, "Update Records")
             Finally
-                cnstr.Close()
+                conn.Close()
             End Try
 
         Else

@@ -59,9 +59,9 @@ Public Class Form2
             If txtEKB.Text <> "" Then
                 ' The expected e-kanban is the part number without hyphens, e.g. part "AB-12-3"
                 ' expects "AB123". The match is exact and case-sensitive.
-                Dim EBKTolnk As String = lbPart.Text.Replace("-", "")
+                Dim Partcode As String = lbPart.Text.Replace("-", "")
 
-                If txtEKB.Text = EBKTolnk Then
+                If txtEKB.Text = Partcode Then
                     Dim mess As String = "EBK :" + txtEKB.Text + " ถูกต้อง!"
                     GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "EKB", txtEKB.Text, "OK", mess, "FG")
                     txtEKB.Enabled = False
@@ -150,9 +150,9 @@ Public Class Form2
                     End If
                     ' The first listed row is the starting line. CInt of an empty lbNo throws and
                     ' lands in the Catch below, which locks the station.
-                    Dim pIno As List(Of PartInfo) = GetPartList(txtPDS.Text, CInt(lbNo.Text))
+                    Dim partList As List(Of PartInfo) = GetPartList(txtPDS.Text, CInt(lbNo.Text))
                     ' Each returned row overwrites the labels, so the last row wins.
-                    For Each pinfo As PartInfo In pIno
+                    For Each pinfo As PartInfo In partList
                         lbSeq.Text = pinfo.xSequence
                         lbPart.Text = pinfo.xPartNo
                         lbSAP.Text = pinfo.xSAP
@@ -301,11 +301,11 @@ Public Class Form2
                                     sqlConnectionn.Open()
                                     Dim sqlTransaction As SqlTransaction = sqlConnectionn.BeginTransaction()
                                     For rowIndex As Integer = 0 To ListView1.Items.Count - 1
-                                        Dim sq As String = ListView1.Items(rowIndex).SubItems(0).Text
-                                        Dim sa As String = ListView1.Items(rowIndex).SubItems(2).Text
+                                        Dim line As String = ListView1.Items(rowIndex).SubItems(0).Text
+                                        Dim seq As String = ListView1.Items(rowIndex).SubItems(2).Text
                                         Dim kb As String = ListView1.Items(rowIndex).SubItems(3).Text
-                                        Dim tg As String = ListView1.Items(rowIndex).SubItems(6).Text
-                                        Dim ek As String = ListView1.Items(rowIndex).SubItems(7).Text
+                                        Dim tag As String = ListView1.Items(rowIndex).SubItems(6).Text
+                                        Dim ekb As String = ListView1.Items(rowIndex).SubItems(7).Text
                                         Dim sqlCommand = New SqlCommand()
                                         sqlCommand.Connection = sqlConnectionn
                                         sqlCommand.Transaction = sqlTransaction
@@ -314,11 +314,11 @@ Public Class Form2
                                         ' to [part-code], 6 to the tag and 7 to the e-kanban.
                                         sqlCommand.CommandText = "INSERT INTO TB_CHECK_SEQ([pds-number],[line-no],[ekb-number],[part-code],[tag007-number],sequence,fgcheck,[fgcheck-date])VALUES(@pds,@line,@ekb,@part,@tag,@seq,1,GETDATE())"
                                         sqlCommand.Parameters.AddWithValue("@pds", txtPDS.Text)
-                                        sqlCommand.Parameters.AddWithValue("@line", sq)
-                                        sqlCommand.Parameters.AddWithValue("@ekb", ek)
+                                        sqlCommand.Parameters.AddWithValue("@line", line)
+                                        sqlCommand.Parameters.AddWithValue("@ekb", ekb)
                                         sqlCommand.Parameters.AddWithValue("@part", kb)
-                                        sqlCommand.Parameters.AddWithValue("@tag", tg)
-                                        sqlCommand.Parameters.AddWithValue("@seq", sa)
+                                        sqlCommand.Parameters.AddWithValue("@tag", tag)
+                                        sqlCommand.Parameters.AddWithValue("@seq", seq)
                                         sqlCommand.ExecuteNonQuery()
                                     Next
                                     sqlTransaction.Commit()
@@ -358,10 +358,10 @@ Public Class Form2
 
                         lbNo.Text = Lines
 
-                        Dim pIno As List(Of PartInfo) = GetPartList(txtPDS.Text, Lines)
+                        Dim partList As List(Of PartInfo) = GetPartList(txtPDS.Text, Lines)
                         ' Each returned row overwrites the labels, so the last row wins. With no
                         ' rows, the labels keep the previous line's values.
-                        For Each pinfo As PartInfo In pIno
+                        For Each pinfo As PartInfo In partList
                             lbSeq.Text = pinfo.xSequence
                             lbPart.Text = pinfo.xPartNo
                             lbSAP.Text = pinfo.xSAP

@@ -34,7 +34,7 @@ Public Class Form3
         txtTAG.Enabled = False
     End Sub
 
-    Private Sub Form2_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+    Private Sub Form3_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         ' Shows the owner again only when the form was opened with one.
         If Not Owner Is Nothing Then Owner.Show()
     End Sub
@@ -267,7 +267,7 @@ Public Class Form3
                 Next row
 
                 Dim ArrSplit() As String
-                Dim PartNo As String
+                Dim SAP As String
 
                 ' A TAG must have exactly three "$"-separated fields: material, sequence and PO,
                 ' for example "M100$2$50". Only the first field is compared, against the current
@@ -282,9 +282,9 @@ Public Class Form3
                     Exit Sub
                 End If
                 If ArrSplit.Length = 3 Then
-                    PartNo = ArrSplit(0)
+                    SAP = ArrSplit(0)
 
-                    If PartNo = lbSAP.Text Then
+                    If SAP = lbSAP.Text Then
                         Dim ss As String
                         ss = "TAG : " & txtTAG.Text & " ถูกต้อง!"
                         GetSQL.CmdExecute(txtPDS.Text, lbNo.Text, lbSeq.Text, "TAG", txtTAG.Text, "OK", ss, "DV")
@@ -396,13 +396,13 @@ Public Class Form3
                             ' This branch runs only when CurrentRow is not the last index, so the
                             ' increment stays in range.
                             CurrentRow = CurrentRow + 1
-                            Dim Nums_p As Integer
+                            Dim NewLineNo As Integer
                             ' The line number text is converted to Integer on assignment and must
                             ' be numeric.
-                            Nums_p = ListView1.Items(CurrentRow).SubItems(0).Text
-                            lbNo.Text = Nums_p
+                            NewLineNo = ListView1.Items(CurrentRow).SubItems(0).Text
+                            lbNo.Text = NewLineNo
                             Dim partList As List(Of PartInfo)
-                            partList = GetPartList(txtPDS.Text, Nums_p)
+                            partList = GetPartList(txtPDS.Text, NewLineNo)
                             For Each partinfo As PartInfo In partList
                                 lbSeq.Text = partinfo.xSequence
                                 lbPart.Text = partinfo.xPartNo
@@ -600,10 +600,10 @@ Public Class Form3
     ''' </summary>
     Private Sub GetIPAddress()
         ' Array for containing IP address collection 
-        Dim hcopy As String = Dns.GetHostName
-        Host = hcopy
-        Dim remoteIPs() As IPAddress = Dns.GetHostEntry(hcopy).AddressList
-        For Each ip As IPAddress In remoteIPs
+        Dim strHostName As String = Dns.GetHostName
+        Host = strHostName
+        Dim ipAddresses() As IPAddress = Dns.GetHostEntry(strHostName).AddressList
+        For Each ip As IPAddress In ipAddresses
             If ip.AddressFamily = Net.Sockets.AddressFamily.InterNetwork Then
                 IPHost = ip.ToString
                 Exit Sub

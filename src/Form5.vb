@@ -78,12 +78,12 @@ Public Class Form5
                     ' A non-numeric first field counts as a bad format too.
                     If Pattern.Length = 4 AndAlso IsNumeric(Pattern(0)) Then
                         Dim SkidNo As Integer = Pattern(0)
-                        Dim Skid As String = Pattern(1)
-                        Dim strQR_Code As String = Pattern(3)
+                        Dim SkidPart As String = Pattern(1)
+                        Dim SkidSeq As String = Pattern(3)
 
                         If SkidNo = lbNo.Text Then
-                            If Skid = lbPart.Text Then
-                                If strQR_Code = lbSeq.Text Then
+                            If SkidPart = lbPart.Text Then
+                                If SkidSeq = lbSeq.Text Then
                                     ' The skid text is left in the box because the EKB handler
                                     ' copies it into column 6 of the current row.
                                     txtSkid.Enabled = False
@@ -232,10 +232,10 @@ Public Class Form5
                         ' If several order rows share this line number, the loop leaves the labels
                         ' holding the last row's values.
                         Dim partList = GetPartList(txtPDS.Text, lbNo.Text)
-                        For Each cartInfo As PartInfo In partList
-                            lbSeq.Text = cartInfo.xSequence
-                            lbPart.Text = cartInfo.xPartNo
-                            lbSAP.Text = cartInfo.xSAP
+                        For Each partInfo As PartInfo In partList
+                            lbSeq.Text = partInfo.xSequence
+                            lbPart.Text = partInfo.xPartNo
+                            lbSAP.Text = partInfo.xSAP
                         Next
 
                         ' CurrentRow indexes ListView1. It starts at the first row and moves
@@ -481,11 +481,11 @@ Public Class Form5
         Host = strHostName
 
         ' Get the IP
-        Dim iphe As System.Net.IPHostEntry = Dns.GetHostEntry(strHostName)
+        Dim hostEntry As System.Net.IPHostEntry = Dns.GetHostEntry(strHostName)
         ' Get the first IPv4 address
-        For Each ipheal As System.Net.IPAddress In iphe.AddressList
-            If ipheal.AddressFamily = Sockets.AddressFamily.InterNetwork Then
-                IPHost = ipheal.ToString()
+        For Each ip As System.Net.IPAddress In hostEntry.AddressList
+            If ip.AddressFamily = Sockets.AddressFamily.InterNetwork Then
+                IPHost = ip.ToString()
                 Return
             End If
         Next
@@ -711,10 +711,10 @@ Public Class Form5
                         Dim NewLineNo As Integer = ListView1.Items(CurrentRow).SubItems(0).Text
                         lbNo.Text = NewLineNo
                         Dim partList = GetPartList(txtPDS.Text, NewLineNo)
-                        For Each cartInfo As PartInfo In partList
-                            lbSeq.Text = cartInfo.xSequence
-                            lbPart.Text = cartInfo.xPartNo
-                            lbSAP.Text = cartInfo.xSAP
+                        For Each partInfo As PartInfo In partList
+                            lbSeq.Text = partInfo.xSequence
+                            lbPart.Text = partInfo.xPartNo
+                            lbSAP.Text = partInfo.xSAP
 
                         Next
                     End If
